@@ -314,10 +314,10 @@ Friend Class AztecEncoder
     Private Shared Sub DrawReferenceGrid(matrix As Boolean(,), baseMatrixSize As Integer)
         Dim matrixSize As Integer = matrix.GetLength(0)
         Dim center As Integer = matrixSize \ 2
-        Dim origCenter As Integer = baseMatrixSize \ 2
 
-        For gridLine As Integer = 0 To baseMatrixSize - 1 Step 15
-            Dim offset As Integer = center - origCenter + gridLine + gridLine \ 15
+        ' The lines run through the center and every 16 modules out from it, where the
+        ' alignment map leaves room for them.
+        For offset As Integer = center Mod 16 To matrixSize - 1 Step 16
 
             ' Dark and light modules alternate, starting on the parity of the center, so the
             ' center row and column are always dark on each grid line.

@@ -80,7 +80,7 @@ Public NotInheritable Class BarcodeGenerator
 
             ' Linear output is one character per module, 1 for bar and 0 for space: modules
             ' True, False, True give "101".
-            If encoded.Kind = BarcodeKind.Linear1D Then
+            If encoded.Kind = BarcodeContentKind.Linear1D Then
                 Dim sb As New StringBuilder(encoded.LinearModules.Count)
                 For Each bar As Boolean In encoded.LinearModules
                     sb.Append(If(bar, "1"c, "0"c))

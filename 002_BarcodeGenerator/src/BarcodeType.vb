@@ -17,4 +17,7 @@ Public Enum BarcodeType
     DataMatrix
     Aztec
     Gs1_128
+    Auto
+    Code93
+    MaxiCode
 End Enum

@@ -32,7 +32,18 @@ Friend Class DataMatrixEncoder
         PadCodewords(codewords, symbolInfo.DataCodewords)
 
         ' Compute RS error codewords
-        Dim errors = DataMatrixReedSolomon.Compute(codewords.ToArray(), symbolInfo.ErrorCodewords)
+        ' 52x52 interleaves two blocks: block b takes every second codeword from b, and its
+        ' check codewords go back to the same interleaved positions.
+        Dim blocks = If(symbolInfo.SymbolRows = 52, 2, 1)
+        Dim errors = New Byte(symbolInfo.ErrorCodewords - 1) {}
+        For b = 0 To blocks - 1
+            Dim block = b
+            Dim blockData = codewords.Where(Function(c, i) i Mod blocks = block).ToArray()
+            Dim blockErrors = DataMatrixReedSolomon.Compute(blockData, symbolInfo.ErrorCodewords \ blocks)
+            For i = 0 To blockErrors.Length - 1
+                errors(i * blocks + b) = blockErrors(i)
+            Next
+        Next
 
         ' Combine data + errors
         Dim allCodewords = New System.Collections.Generic.List(Of Byte)(codewords.Count + errors.Length)

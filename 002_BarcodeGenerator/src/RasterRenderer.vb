@@ -62,7 +62,7 @@ Friend NotInheritable Class RasterRenderer
         Next
 
         Dim drewText As Boolean = False
-        If result.Kind = BarcodeKind.Linear Then
+        If result.Kind = BarcodeContentKind.Linear1D Then
             drewText = DrawLinear(pixels, outWidth, outHeight, result, options, fore)
         Else
             DrawMatrix(pixels, outWidth, outHeight, result, options, fore)
