@@ -441,6 +441,8 @@ Public Class frm_apply_wizard
     ''' Run starts on Shown so the form is visible before the blocking work begins.
     ''' </summary>
     Private Sub frm_apply_wizard_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        Run()
+        ' Posted, so that Run (and cancel_setup's Dispose) runs inside the dialog's message loop
+        ' also on Mono, which raises Shown before that loop starts.
+        BeginInvoke(New MethodInvoker(AddressOf Run))
     End Sub
 End Class

@@ -75,7 +75,7 @@ Public Class FrmBarcodeSettings
             BarcodeType.Code39,
             BarcodeType.Code93,
             BarcodeType.Codabar,
-            BarcodeType.QR,
+            BarcodeType.QRCode,
             BarcodeType.Aztec,
             BarcodeType.DataMatrix,
             BarcodeType.PDF417,

@@ -857,7 +857,8 @@ Public Class FrmBatchPrint
 
     Private Sub gridRows_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles _gridRows.CellValueChanged
         ' A negative RowIndex means the column header.
-        If _loadingRows OrElse e.RowIndex < 0 Then
+        ' The Status column is written by the form itself, so its own changes are not user edits.
+        If _loadingRows OrElse e.RowIndex < 0 OrElse e.ColumnIndex = colStatus.Index Then
             Return
         End If
 

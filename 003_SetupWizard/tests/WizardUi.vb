@@ -1,0 +1,79 @@
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+Imports Xunit
+
+' The wizard's forms are single instances in Module code, so the tests share them and run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs test steps on one UI thread with a message loop, as the program runs its forms, and answers
+''' every message box the step opens, keeping its text.
+''' </summary>
+Friend NotInheritable Class WizardUi
+    Private Shared ReadOnly marshal As Control = StartUiThread()
+
+    ''' <summary>
+    ''' The thread only touches locals: a Shared field would wait for this type's initializer.
+    ''' </summary>
+    Private Shared Function StartUiThread() As Control
+        Dim ready As New ManualResetEvent(False)
+        Dim target As Control = Nothing
+        Dim thread As New Thread(Sub()
+                                     target = New Control()
+                                     target.CreateControl()
+                                     Dim handle As IntPtr = target.Handle
+                                     ready.Set()
+                                     Application.Run()
+                                 End Sub)
+        thread.IsBackground = True
+        thread.SetApartmentState(ApartmentState.STA)
+        thread.Start()
+        ready.WaitOne()
+        Return target
+    End Function
+
+    ''' <summary>
+    ''' Runs the step, then lets queued events (such as Shown) run; returns the texts of the message
+    ''' boxes it opened, each answered with answer.
+    ''' </summary>
+    Public Shared Function Run(stepAction As Action, Optional answer As DialogResult = DialogResult.OK) As List(Of String)
+        Dim messages As New List(Of String)
+        Dim failure As Exception = Nothing
+        marshal.Invoke(Sub()
+                           Using timer As New System.Windows.Forms.Timer With {.Interval = 50}
+                               AddHandler timer.Tick, Sub() AnswerMessageBoxes(messages, answer)
+                               timer.Start()
+                               Try
+                                   stepAction()
+                                   Application.DoEvents()
+                               Catch ex As Exception
+                                   failure = ex
+                               End Try
+                           End Using
+                       End Sub)
+        If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
+        Return messages
+    End Function
+
+    Private Shared Sub AnswerMessageBoxes(messages As List(Of String), answer As DialogResult)
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If form.GetType().Name = "MessageBoxForm" AndAlso form.Visible Then
+                messages.Add(CStr(form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form)))
+                form.DialogResult = answer
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Hides every step, so each test starts from the Upgrade Center alone.
+    ''' </summary>
+    Public Shared Sub ShowOnlyUpgradeCenter()
+        Run(Sub()
+                For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    form.Hide()
+                Next
+                Setup_Wizard.code.frmupgrade.Show()
+            End Sub)
+    End Sub
+End Class
