@@ -189,27 +189,18 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J22_QuickEditorsChangeTheSelectedElement()
+    Public Sub J22_J23_QuickEditorsAndBindToChangeTheSelectedElement()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Price")
                 d._nudQuickX.Value = 4
                 d._chkQuickItalic.Checked = True
+                d._cmbQuickBindTo.Text = "{Price:0.000}"
                 d._txtQuickName.Text = "Barcode"
                 Dim price = DirectCast(Tpl(d).Elements(2), TextElement)
                 Assert.Equal({4D, 46D}, {price.Xmm, price.WidthMm})
                 Assert.True(price.Italic)
-                Assert.Equal("Barcode 2", price.Name)
-            End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub J23_BindToWritesTheExpression()
-        Sta(Sub()
-                Dim d = Designer()
-                SelectOnly(d, "Product Name")
-                d._cmbQuickBindTo.Text = "{Price:0.000}"
-                Assert.Equal("{Price:0.000}", DirectCast(Named(d, "Product Name"), TextElement).TextExpression)
+                Assert.Equal({"Barcode 2", "{Price:0.000}"}, {price.Name, price.TextExpression})
             End Sub)
     End Sub
 
@@ -232,7 +223,11 @@ Public Class DesignerJobTests
     Public Sub J25_BarcodeSettingsDialogChangesTheSymbology()
         Sta(Sub()
                 Dim d = Designer()
+                ' Picked from the Layers tab, the barcode keeps its font editors in the Quick tab.
+                d.tabsSide.SelectedTab = d.tabLayers
                 SelectOnly(d, "Barcode")
+                d.tabsSide.SelectedTab = d.tabProperties
+                Assert.True(d._cmbQuickFont.Enabled)
                 OnModal(Dialog(Of FrmBarcodeSettings)(Sub(f)
                                                           f._cmbSymbology.SelectedItem = BarcodeType.Ean13
                                                           f._chkShowText.Checked = False

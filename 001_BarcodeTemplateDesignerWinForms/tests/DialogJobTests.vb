@@ -19,6 +19,7 @@ Public Class DialogJobTests
     Public Sub J40_PreflightAutoFixChangesTheTemplateAndExportsCsv()
         Sta(Sub()
                 Dim d = Designer()
+                Click(d.btnAddRect)
                 Dim csv = Temp("preflight.csv")
                 OnModal(Dialog(Of FrmPreflightReport)(Sub(f)
                                                           Assert.Contains("in 7 sample(s)", f._lblSummary.Text)
@@ -26,11 +27,12 @@ Public Class DialogJobTests
                                                           f._btnExport.PerformClick()
                                                           f._btnClose.PerformClick()
                                                       End Sub),
-                        Box("Apply safe automatic fixes", DialogResult.Yes), Box("Applied 1 automatic fix(es).", DialogResult.OK),
+                        Box("Apply safe automatic fixes", DialogResult.Yes), Box("Applied ", DialogResult.OK),
                         PickFile(csv), Box("exported successfully", DialogResult.OK))
                 Click(d._btnPreflight)
-                Assert.Equal(TextAutoFitMode.ReduceFontToFit, DirectCast(Named(d, "Product Name"), TextElement).AutoFitMode)
-                Assert.StartsWith("* ", d.Text)
+                Assert.True(Named(d, "Rectangle").Locked)
+                Click(d._btnUndo)
+                Assert.False(Named(d, "Rectangle").Locked)
                 Assert.Equal(&HEF, File.ReadAllBytes(csv)(0))
             End Sub)
     End Sub

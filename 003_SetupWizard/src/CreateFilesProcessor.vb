@@ -51,15 +51,6 @@ Public NotInheritable Class CreateFilesProcessor
         Dim result As New CreateFilesResult
         Try
             Dim source As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, PayloadFolder)
-            If Not Directory.Exists(source) Then
-                result.ErrorMessage = "The application files were not found in " & source
-                Return result
-            End If
-            If String.IsNullOrWhiteSpace(options.InstallPath) Then
-                result.ErrorMessage = "Please, choose the application folder"
-                Return result
-            End If
-
             Dim files As String() = Directory.GetFiles(source, "*", SearchOption.AllDirectories)
             Dim totalSteps As Integer = files.Length + 2
             Dim stepNumber As Integer = 0
@@ -69,8 +60,6 @@ Public NotInheritable Class CreateFilesProcessor
             For Each sourceFile As String In files
                 stepNumber += 1
                 Dim target As String = Path.Combine(options.InstallPath, sourceFile.Substring(source.Length).TrimStart(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar))
-                ' An upgrade keeps the settings the installed programs already have.
-                If options.IsUpgrade AndAlso target.EndsWith(".config", StringComparison.OrdinalIgnoreCase) AndAlso File.Exists(target) Then Continue For
                 Report(progress, totalSteps, stepNumber, "Copying " & Path.GetFileName(sourceFile))
                 Directory.CreateDirectory(Path.GetDirectoryName(target))
                 File.Copy(sourceFile, target, True)

@@ -111,24 +111,15 @@ Public NotInheritable Class UpgradePackageRunner
     End Function
 
     Friend Shared Function FindPendingMigrations(connection As SqlConnection, packageRoot As String, excludedVersions As IEnumerable(Of String)) As List(Of String)
-        Dim applied As New List(Of Version)
-        Dim baseline As New Version(0, 0)
-        Using command As New SqlCommand("SELECT PackageVersion, PackageKind FROM SetupPackageHistory", connection)
-            Using reader = command.ExecuteReader()
-                While reader.Read()
-                    Dim version As Version = ParseVersion(reader.GetString(0))
-                    applied.Add(version)
-                    If reader.GetString(1) = "baseline" AndAlso version > baseline Then baseline = version
-                End While
-            End Using
-        End Using
+        Dim history As List(Of KeyValuePair(Of Version, String)) = ReadHistory(connection)
+        Dim baseline As Version = history.Where(Function(row) row.Value = "baseline").Select(Function(row) row.Key).DefaultIfEmpty(New Version(0, 0)).Max()
 
         Dim excluded As New List(Of Version)
         If excludedVersions IsNot Nothing Then excluded.AddRange(excludedVersions.Select(AddressOf ParseVersion))
 
         Return FindMigrationPackages(packageRoot).Where(Function(manifestPath)
                                                             Dim version As Version = ParseVersion(UpgradePackageJson.LoadManifest(manifestPath).PackageVersion)
-                                                            Return version > baseline AndAlso Not applied.Contains(version) AndAlso Not excluded.Contains(version)
+                                                            Return version > baseline AndAlso Not history.Any(Function(row) row.Key = version) AndAlso Not excluded.Contains(version)
                                                         End Function).ToList()
     End Function
 
@@ -136,15 +127,22 @@ Public NotInheritable Class UpgradePackageRunner
     ''' The highest package version recorded in the database, or Nothing when none is.
     ''' </summary>
     Friend Shared Function GetInstalledVersion(connection As SqlConnection) As String
-        Dim highest As String = Nothing
-        Using command As New SqlCommand("SELECT PackageVersion FROM SetupPackageHistory", connection)
+        Return ReadHistory(connection).Select(Function(row) row.Key.ToString()).LastOrDefault()
+    End Function
+
+    ''' <summary>
+    ''' The packages recorded in SetupPackageHistory, version and kind, lowest version first.
+    ''' </summary>
+    Private Shared Function ReadHistory(connection As SqlConnection) As List(Of KeyValuePair(Of Version, String))
+        Dim history As New List(Of KeyValuePair(Of Version, String))
+        Using command As New SqlCommand("SELECT PackageVersion, PackageKind FROM SetupPackageHistory", connection)
             Using reader = command.ExecuteReader()
                 While reader.Read()
-                    If highest Is Nothing OrElse ParseVersion(reader.GetString(0)) > ParseVersion(highest) Then highest = reader.GetString(0)
+                    history.Add(New KeyValuePair(Of Version, String)(ParseVersion(reader.GetString(0)), reader.GetString(1)))
                 End While
             End Using
         End Using
-        Return highest
+        Return history.OrderBy(Function(row) row.Key).ToList()
     End Function
 
     Friend Shared Function CountScripts(manifestPaths As IEnumerable(Of String)) As Integer

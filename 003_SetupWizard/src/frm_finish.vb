@@ -8,11 +8,9 @@ Public Class frm_finish
     ''' </summary>
     Private Sub frm_finish_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         frmcreatefiles.Hide()
-        If ServiceInstallerHelper.ServiceList.Count > 0 Then
-            Using services As New FrmServiceProgress(frmcreatefiles.TextBox1.Text)
-                services.ShowDialog()
-            End Using
-        End If
+        Using services As New FrmServiceProgress(frmcreatefiles.TextBox1.Text)
+            services.ShowDialog()
+        End Using
         Label2.Text = "The application was installed in:" & vbCrLf & frmcreatefiles.Application_path & vbCrLf & vbCrLf &
             "Select Finish to close the wizard."
     End Sub

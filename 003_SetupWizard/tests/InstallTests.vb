@@ -154,11 +154,13 @@ Public Class InstallTests
         Dim target = Path.Combine(Path.GetTempPath(), "SetupWizardFiles_" & Guid.NewGuid().ToString("N"))
         ' Mono's desktop folder, so that the shortcut lands in the test's folder.
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", target)
+        CreateBaselineDatabase("solvilor_files")
         Using New SavedConnectionsScope()
-            frm_conn.Add_New_Connection("PrisaVex", sql.Server, "solvilor_files", SqlStandInFixture.UserId, SqlStandInFixture.Password, "1.0.1.0", "RETA", "", True)
+            frm_conn.Add_New_Connection("PrisaVex", sql.Server, "solvilor_files", SqlStandInFixture.UserId, SqlStandInFixture.Password, "", "RETA", "", True)
             WizardUi.Run(Sub() frmcreatefiles.Show())
             Dim messages = WizardUi.Run(Sub()
                                             frmcreatefiles.TextBox1.Text = target
+                                            frmcreatefiles.Application_Version = Nothing
                                             frmcreatefiles.CheckBox1.Checked = True
                                             frmcreatefiles.btn_next.PerformClick()
                                         End Sub)
@@ -168,6 +170,8 @@ Public Class InstallTests
             Assert.Contains(Path.Combine(target, "BarcodeTemplateDesignerWinForms.exe"), File.ReadAllText(shortcut))
             Assert.True(Application.OpenForms.OfType(Of frm_finish)().Single().Visible)
             Assert.Equal(target, frm_conn.Get_Connection().app_path)
+            ' No version came from a fresh install (existing database, upgrade): the database's own is saved.
+            Assert.Equal("1.0.0.0", frm_conn.Get_Connection().version)
 
             Dim connectionString As String = Nothing, displayName As String = Nothing, errorMessage As String = Nothing
             Assert.True(SolviLorConnectionAdapter.TryLoadSavedConnection(connectionString, displayName, errorMessage), errorMessage)

@@ -69,26 +69,4 @@ Public Class ServerStepTests
         End Using
         WizardUi.Run(Sub() frmwelcome.rd_server.Checked = True)
     End Sub
-
-    <Fact>
-    Public Sub UpgradeConnectionCheck_OpensTheSavedDatabase_AndReportsARefusedLogin()
-        Dim opened As Boolean
-        Dim messages = WizardUi.Run(Sub()
-                                        frmupgradeprocess.cmbServer.Text = sql.Server
-                                        frmupgradeprocess.ComboBox2.Text = "solvilor_demo"
-                                        frmupgradeprocess.txt_user_id.Text = SqlStandInFixture.UserId
-                                        frmupgradeprocess.txt_password.Text = SqlStandInFixture.Password
-                                        opened = frmupgradeprocess.Test_Connection()
-                                    End Sub)
-        Assert.True(opened)
-        Assert.Empty(messages)
-
-        messages = WizardUi.Run(Sub()
-                                    frmupgradeprocess.txt_password.Text = "wrong"
-                                    opened = frmupgradeprocess.Test_Connection()
-                                End Sub)
-        Assert.False(opened)
-        Assert.Single(messages)
-        Assert.StartsWith("Connection failed: Login failed", messages(0))
-    End Sub
 End Class

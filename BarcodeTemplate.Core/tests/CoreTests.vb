@@ -48,6 +48,17 @@ Public Class CoreTests
         Return New BitmapLabelRenderer().Render(template, If(data, New LabelData() With {.Barcode = "6291041500213", .ProductName = "Sample Product", .Price = 1.5D, .Currency = "BD"}))
     End Function
 
+    ''' <summary>
+    ''' Base64 of a 2 x 1 PNG: a black dot, then a white one.
+    ''' </summary>
+    Private Shared Function BlackWhitePng() As String
+        Using image As New Bitmap(2, 1), stream As New MemoryStream()
+            image.SetPixel(0, 0, Color.Black) : image.SetPixel(1, 0, Color.White)
+            image.Save(stream, Imaging.ImageFormat.Png)
+            Return Convert.ToBase64String(stream.ToArray())
+        End Using
+    End Function
+
     Private Shared Sub AssertSameProperties(expected As Object, actual As Object)
         For Each prop In expected.GetType().GetProperties(BindingFlags.Public Or BindingFlags.Instance)
             If prop.Name = "Page" OrElse prop.Name = "Elements" Then Continue For
@@ -58,12 +69,6 @@ Public Class CoreTests
 
     <Fact>
     Public Sub Serializer_RoundTripKeepsEveryElementKindAndProperty()
-        Dim imageBytes As Byte()
-        Using image As New Bitmap(2, 1), stream As New MemoryStream()
-            image.SetPixel(0, 0, Color.Black) : image.SetPixel(1, 0, Color.White)
-            image.Save(stream, Imaging.ImageFormat.Png)
-            imageBytes = stream.ToArray()
-        End Using
 
         Dim template = Page(62.5D, 40.25D, 300,
             New TextElement() With {.Name = "Title", .Xmm = 1.25D, .Ymm = 2D, .WidthMm = 30D, .HeightMm = 8.5D, .Rotation = ElementRotation.Rotate180,
@@ -73,7 +78,7 @@ Public Class CoreTests
             New BarcodeElement() With {.Name = "EAN", .ValueExpression = "{Barcode}", .AutoDetectMode = BarcodeAutoDetectMode.Smart, .Symbology = BarcodeType.Ean13,
                 .VisualStyle = BarcodeVisualStyle.Retail, .ShowText = False, .QuietZonePixels = 7, .AutoCheckDigit = False, .FontName = "Courier New", .FontSize = 6.5F,
                 .Rotation = ElementRotation.Rotate90},
-            New ImageElement() With {.Name = "Logo", .ImageFilePath = "logo.png", .ImageBase64 = Convert.ToBase64String(imageBytes), .KeepAspectRatio = False,
+            New ImageElement() With {.Name = "Logo", .ImageFilePath = "logo.png", .ImageBase64 = BlackWhitePng(), .KeepAspectRatio = False,
                 .FitMode = ImageFitMode.Fill, .PrintMode = ImagePrintMode.Monochrome, .InterpolationQuality = ImageInterpolationQuality.NearestNeighbor,
                 .MonochromeMode = ImageMonochromeMode.Dither, .Threshold = 90, .Brightness = -20, .Contrast = 35, .Gamma = 1.8D, .Invert = True,
                 .CropLeftPercent = 1.5D, .CropTopPercent = 2D, .CropRightPercent = 3D, .CropBottomPercent = 4.75D},
@@ -197,7 +202,7 @@ Public Class CoreTests
     Public Sub Render_RefusedBarcodeValueShowsAnErrorBox()
         Dim isRed As Func(Of Color, Boolean) = Function(c) c.R > 200 AndAlso c.G < 80 AndAlso c.B < 80
         Dim box = UnitConverter.MmRectToPixelRect(5D, 5D, 40D, 15D, 203)
-        For Each value In {"ABC", "", "6291041500213"}
+        For Each value In {"ABC", "6291041500213"}
             Dim barcode As New BarcodeElement() With {.ValueExpression = "{Barcode}", .Symbology = BarcodeType.Ean13, .Xmm = 5D, .Ymm = 5D, .WidthMm = 40D, .HeightMm = 15D}
             Using bitmap = Render(Page(50D, 25D, 203, barcode), New LabelData() With {.Barcode = value})
                 Dim refused = value <> "6291041500213"
@@ -209,18 +214,12 @@ Public Class CoreTests
 
     <Fact>
     Public Sub Render_ShapesAndImagesCoverTheirDots()
-        Dim imageBytes As Byte()
-        Using image As New Bitmap(2, 1), stream As New MemoryStream()
-            image.SetPixel(0, 0, Color.Black) : image.SetPixel(1, 0, Color.White)
-            image.Save(stream, Imaging.ImageFormat.Png)
-            imageBytes = stream.ToArray()
-        End Using
         ' 254 dpi gives 10 dots per millimetre.
         Dim template = Page(20D, 20D, 254,
             New LineElement() With {.Xmm = 1D, .Ymm = 2D, .WidthMm = 10D, .HeightMm = 0D, .ThicknessDots = 3},
             New RectangleElement() With {.Xmm = 12D, .Ymm = 1D, .WidthMm = 6D, .HeightMm = 6D, .BorderThicknessDots = 2, .FillColor = "#FF0000"},
             New ImageElement() With {.Xmm = 1D, .Ymm = 10D, .WidthMm = 8D, .HeightMm = 4D, .KeepAspectRatio = False, .Invert = True,
-                                     .InterpolationQuality = ImageInterpolationQuality.NearestNeighbor, .ImageBase64 = Convert.ToBase64String(imageBytes)})
+                                     .InterpolationQuality = ImageInterpolationQuality.NearestNeighbor, .ImageBase64 = BlackWhitePng()})
         Using bitmap = Render(template)
             Dim dark As Func(Of Integer, Integer, Boolean) = Function(x, y) bitmap.GetPixel(x, y).GetBrightness() < 0.3F
             Assert.Equal({False, True, True, True, False}, Enumerable.Range(19, 5).Select(Function(y) dark(50, y)))

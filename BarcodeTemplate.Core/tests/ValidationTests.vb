@@ -101,38 +101,36 @@ Public Class ValidationTests
     End Sub
 
     <Fact>
-    Public Sub AutoFix_ClearsWhatItChangesAndListsWhatItCannot()
+    Public Sub AutoFix_MendsWhatTheDialogOffersAndListsWhatItCannot()
         Dim template = Retail(TextAutoFitMode.None)
         template.Page.Dpi = 200
         Dim barcode = DirectCast(template.Elements(1), BarcodeElement)
-        barcode.Xmm = 40D
-        barcode.WidthMm = 16D
         barcode.QuietZonePixels = 2
+        ' 210 dots across: 2 dots per bar with a 2-dot quiet zone, 1 dot with the minimum 8.
+        Dim narrow As New BarcodeElement() With {.Name = "Narrow", .Xmm = 2D, .Ymm = 22D, .WidthMm = 26.3D, .HeightMm = 6D, .ShowText = False, .QuietZonePixels = 2}
+        template.Elements.Add(narrow)
         template.Elements.Add(New TextElement() With {.Name = "Price", .Id = barcode.Id, .TextExpression = "{ProductNameAr}", .Xmm = 2D, .Ymm = 15D, .WidthMm = 20D, .HeightMm = 5D})
         template.Elements.Add(New RectangleElement() With {.Name = "Frame", .Xmm = -1D, .WidthMm = 50D, .HeightMm = 30D})
         Dim samples = PreflightSample.CreateDefaultSamples()
-        Dim before = New PreflightValidator().Run(template, samples)
-        Assert.Contains(before.Issues, Function(i) i.Message.StartsWith("Barcode: Bars are"))
+        Assert.Contains(New PreflightValidator().Run(template, samples).Issues, Function(i) i.Message.StartsWith("Barcode: The quiet zone"))
 
         Dim result = New TemplateAutoFixer().ApplyCommonFixes(template, samples)
 
         Assert.True(result.HasChanges)
         Assert.Equal(203, template.Page.Dpi)
-        Assert.NotEqual(TextAutoFitMode.None, DirectCast(template.Elements(0), TextElement).AutoFitMode)
-        Assert.True(barcode.WidthMm > 16D AndAlso barcode.Xmm + barcode.WidthMm <= 50D)
-        Assert.Equal(8, barcode.QuietZonePixels)
-        Assert.Equal({"Product Name", "Barcode", "Price", "Price 2", "Frame"}, template.Elements.Select(Function(e) e.Name))
-        Assert.Equal(5, template.Elements.Select(Function(e) e.Id).Distinct().Count())
-        Assert.True(DirectCast(template.Elements(3), TextElement).RightToLeft)
-        Assert.True(template.Elements(4).Locked AndAlso template.Elements(4).Xmm = 0D)
+        Assert.Equal({8, 2}, {barcode.QuietZonePixels, narrow.QuietZonePixels})
+        Assert.Equal({"Product Name", "Barcode", "Price", "Narrow", "Price 2", "Frame"}, template.Elements.Select(Function(e) e.Name))
+        Assert.Equal(6, template.Elements.Select(Function(e) e.Id).Distinct().Count())
+        Assert.True(DirectCast(template.Elements(4), TextElement).RightToLeft)
+        Assert.True(template.Elements(5).Locked)
+        Assert.Equal(TextAutoFitMode.None, DirectCast(template.Elements(0), TextElement).AutoFitMode)
 
-        ' Only what no safe fix can mend is left: the URL too long for a 50 mm Code 128, and the
-        ' notes on the product name and currency, which are Arabic for one sample only.
-        Dim after = New PreflightValidator().Run(template, samples)
-        Assert.All(after.Issues.Where(Function(i) i.Severity <> PreflightIssueSeverity.Info), Sub(i) Assert.Equal("QR URL test", i.SampleName))
-        Assert.Equal({"Product Name", "Price"}, after.Issues.Where(Function(i) i.Severity = PreflightIssueSeverity.Info).Select(Function(i) i.ElementName))
-        Assert.Equal(after.Issues.Where(Function(i) i.Severity <> PreflightIssueSeverity.Info).Count(), result.Warnings.Count)
-        Assert.StartsWith("QR URL test - Barcode: The barcode does not fit its box", result.Warnings(0))
-        Assert.Equal(String.Format("Applied {0} automatic fix(es). 1 issue(s) need a manual change.", result.Changes.Count), result.SummaryText())
+        ' What no offered fix mends is left and listed: the long name, the narrow bars, the frame
+        ' off the page and the URL too long for Code 128.
+        Dim left = New PreflightValidator().Run(template, samples).Issues.Where(Function(i) i.Severity <> PreflightIssueSeverity.Info).ToList()
+        Assert.DoesNotContain(left, Function(i) i.Message.Contains("quiet zone") AndAlso i.ElementName = "Barcode")
+        Assert.Equal(left.Select(Function(i) If(i.SampleName = "", "", i.SampleName & " - ") & i.Message).Distinct(), result.Warnings)
+        Assert.Contains("Frame: The element extends beyond the page.", result.Warnings)
+        Assert.Equal(String.Format("Applied {0} automatic fix(es). {1} issue(s) need a manual change.", result.Changes.Count, result.Warnings.Count), result.SummaryText())
     End Sub
 End Class

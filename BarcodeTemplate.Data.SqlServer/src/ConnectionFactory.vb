@@ -5,10 +5,10 @@ Imports System.Data.SqlClient
 ''' library.
 ''' </summary>
 Public Class ConnectionFactory
-    Public ReadOnly Property ConnectionString As String
+    Private ReadOnly _connectionString As String
 
     Public Sub New(connectionString As String)
-        Me.ConnectionString = If(connectionString, "")
+        _connectionString = connectionString
     End Sub
 
     ''' <summary>
@@ -16,7 +16,7 @@ Public Class ConnectionFactory
     ''' throws the SqlException as it is, so forms can show its message.
     ''' </summary>
     Public Function OpenConnection() As SqlConnection
-        Dim connection As New SqlConnection(ConnectionString)
+        Dim connection As New SqlConnection(_connectionString)
         Try
             connection.Open()
         Catch

@@ -35,7 +35,7 @@ Public Class ItemLookupRepository
     End Function
 
     Private Shared Function ReadItem(reader As SqlDataReader) As LabelData
-        Dim data As New LabelData() With {.Extra = New Dictionary(Of String, Object)()}
+        Dim data As New LabelData()
 
         For index As Integer = 0 To reader.FieldCount - 1
             Dim value As Object = reader.GetValue(index)

@@ -39,8 +39,6 @@ Public Class MyRegistryConnection
     ''' saved becomes the default even when makeDefault is False.
     ''' </summary>
     Public Function Add_New_Connection(name As String, server As String, database As String, userId As String, password As String, version As String, appCode As String, appPath As String, makeDefault As Boolean) As Boolean
-        If String.IsNullOrWhiteSpace(name) Then Throw New ArgumentException("Connection name is required.", "name")
-
         Using root = Registry.CurrentUser.CreateSubKey(ConnectionsKey)
             Using key = root.CreateSubKey(name)
                 key.SetValue("Server", If(server, ""))

@@ -18,9 +18,7 @@ Module Program
             Console.Error.WriteLine("Usage: mono SqlServerStandIn.exe <port> <dataFolder> <login> <password> [<parentProcessId>]")
             Return 2
         End If
-        SqliteFunction.RegisterFunction(GetType(DbIdFunction))
-        SqliteFunction.RegisterFunction(GetType(DbNameFunction))
-        SqliteFunction.RegisterFunction(GetType(NewIdFunction))
+        SqliteFunction.RegisterFunction(GetType(DatabaseFunction))
         Dim catalog As New DatabaseCatalog(args(1))
         DatabaseCatalog.Current = catalog
         Dim listener As New TcpListener(IPAddress.Loopback, Integer.Parse(args(0), CultureInfo.InvariantCulture))

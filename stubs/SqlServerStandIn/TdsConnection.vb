@@ -32,7 +32,6 @@ Friend NotInheritable Class TdsConnection
         Public ReadOnly Message As New MemoryStream()
         Public MessageType As Byte
         Public Reset As Boolean
-        Public Started As Boolean
         Public Queue As Concurrent.BlockingCollection(Of Tuple(Of Byte, Byte(), Boolean))
     End Class
 
@@ -168,7 +167,7 @@ Friend NotInheritable Class TdsConnection
                 Dim attention As New TdsTokenWriter()
                 attention.Done(&HFD, TdsTokenWriter.DoneAttn, 0, 0)
                 Send(channel, attention.ToArray())
-            Case &H1, &H3, &HE
+            Case &H1, &H3
                 Dim out As New TdsTokenWriter()
                 SyncLock _writeLock
                     If _engine Is Nothing Then Throw New IOException("Request before login.")
@@ -180,14 +179,8 @@ Friend NotInheritable Class TdsConnection
                         r.ReadBytes(r.ReadInt32() - 4)
                         If type = &H1 Then
                             _engine.ExecuteBatch(Encoding.Unicode.GetString(r.ReadBytes(CInt(r.BaseStream.Length - r.BaseStream.Position))), out)
-                        ElseIf type = &H3 Then
-                            Rpc(r, out)
                         Else
-                            Dim kind = r.ReadUInt16()
-                            Dim name = ""
-                            If kind = 5 Then r.ReadByte()
-                            If r.BaseStream.Position < r.BaseStream.Length Then name = BVarChar(r)
-                            _engine.TransactionRequest(kind, name, out)
+                            Rpc(r, out)
                         End If
                     Catch ex As SqlServerError
                         out.Error(ex)
@@ -278,15 +271,13 @@ Friend NotInheritable Class TdsConnection
         r.ReadUInt16()
         Dim values As New List(Of RpcParameter)
         While r.BaseStream.Position < r.BaseStream.Length
-            Dim p As New RpcParameter With {.Name = BVarChar(r)}
-            p.IsOutput = (r.ReadByte() And &H1) <> 0
-            p.Value = ReadTypedValue(r, p.Type)
-            values.Add(p)
+            Dim name = BVarChar(r)
+            r.ReadByte()
+            values.Add(New RpcParameter With {.Name = name, .Value = ReadTypedValue(r)})
         End While
         If procId <> 10 AndAlso Not procName.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) Then
-            Throw New SqlServerError(2812, 16, "Could not find stored procedure '" & If(procName, procId.ToString()) & "'.")
+            Throw New SqlServerError(2812, 16, "Could not find stored procedure '" & If(procName <> "", procName, procId.ToString()) & "'.")
         End If
-        out.InProc = True
         _engine.ExecuteRpc(CStr(values(0).Value), values.Skip(2).ToList(), out)
     End Sub
 
@@ -294,91 +285,21 @@ Friend NotInheritable Class TdsConnection
         Return Encoding.Unicode.GetString(r.ReadBytes(r.ReadByte() * 2))
     End Function
 
-    ''' <summary>Reads a parameter's TYPE_INFO and value as SqlClient sends them.</summary>
-    Private Shared Function ReadTypedValue(r As BinaryReader, ByRef type As SqlType) As Object
+    ''' <summary>Reads a parameter's TYPE_INFO and value as SqlClient sends the suite's parameters: int, datetime and nvarchar.</summary>
+    Private Shared Function ReadTypedValue(r As BinaryReader) As Object
         Dim code = r.ReadByte()
         Select Case code
-            Case &H26
-                Dim size = r.ReadByte()
-                type = New SqlType(If(size = 8, TdsKind.BigInt, If(size = 2, TdsKind.SmallInt, If(size = 1, TdsKind.TinyInt, TdsKind.Int))))
+            Case &H26, &H6F
+                ' intn and datetimen: the type's length, then the value's: 0 (NULL), 4 (int) or 8 (datetime).
+                r.ReadByte()
                 Select Case r.ReadByte()
                     Case 0 : Return Nothing
-                    Case 1 : Return CLng(r.ReadByte())
-                    Case 2 : Return CLng(r.ReadInt16())
                     Case 4 : Return CLng(r.ReadInt32())
-                    Case Else : Return r.ReadInt64()
+                    Case Else : Return New DateTime(1900, 1, 1).AddDays(r.ReadInt32()).AddMilliseconds(Math.Round(r.ReadUInt32() / 0.3))
                 End Select
-            Case &H68
-                r.ReadByte()
-                type = New SqlType(TdsKind.Bit)
-                Return If(r.ReadByte() = 0, Nothing, CObj(r.ReadByte() <> 0))
-            Case &H6A, &H6C
-                r.ReadByte()
-                type = New SqlType(TdsKind.Decimal) With {.Precision = r.ReadByte(), .Scale = r.ReadByte()}
-                Dim length = r.ReadByte()
-                If length = 0 Then Return Nothing
-                Dim positive = r.ReadByte() = 1
-                Dim magnitude(15) As Byte
-                r.ReadBytes(length - 1).CopyTo(magnitude, 0)
-                Return New Decimal(BitConverter.ToInt32(magnitude, 0), BitConverter.ToInt32(magnitude, 4), BitConverter.ToInt32(magnitude, 8), Not positive, type.Scale)
-            Case &H6D
-                r.ReadByte()
-                type = New SqlType(TdsKind.Float)
-                Select Case r.ReadByte()
-                    Case 0 : Return Nothing
-                    Case 4 : Return CDbl(r.ReadSingle())
-                    Case Else : Return r.ReadDouble()
-                End Select
-            Case &H6E
-                r.ReadByte()
-                type = New SqlType(TdsKind.Decimal) With {.Precision = 19, .Scale = 4}
-                Select Case r.ReadByte()
-                    Case 0 : Return Nothing
-                    Case 4 : Return r.ReadInt32() / 10000D
-                    Case Else
-                        Dim high = CLng(r.ReadInt32())
-                        Return ((high << 32) Or r.ReadUInt32()) / 10000D
-                End Select
-            Case &H6F
-                r.ReadByte()
-                type = New SqlType(TdsKind.DateTime)
-                Select Case r.ReadByte()
-                    Case 0 : Return Nothing
-                    Case 4
-                        Dim days = r.ReadUInt16()
-                        Return New DateTime(1900, 1, 1).AddDays(days).AddMinutes(r.ReadUInt16())
-                    Case Else
-                        Dim days = r.ReadInt32()
-                        Return New DateTime(1900, 1, 1).AddDays(days).AddMilliseconds(Math.Round(r.ReadUInt32() / 0.3))
-                End Select
-            Case &H24
-                r.ReadByte()
-                type = New SqlType(TdsKind.Guid)
-                Return If(r.ReadByte() = 0, Nothing, CObj(New Guid(r.ReadBytes(16))))
-            Case &H28, &H29, &H2A, &H2B
-                Dim scale As Byte = If(code = &H28, CByte(0), r.ReadByte())
-                type = New SqlType(If(code = &H29, TdsKind.NVarChar, TdsKind.DateTime))
-                Dim length = r.ReadByte()
-                If length = 0 Then Return Nothing
-                Dim time As TimeSpan = TimeSpan.Zero
-                If code <> &H28 Then
-                    Dim timeBytes = r.ReadBytes(If(scale <= 2, 3, If(scale <= 4, 4, 5)))
-                    Dim units As Long = 0
-                    For k = timeBytes.Length - 1 To 0 Step -1
-                        units = (units << 8) Or timeBytes(k)
-                    Next
-                    time = TimeSpan.FromTicks(units * CLng(Math.Pow(10, 7 - scale)))
-                End If
-                If code = &H29 Then Return time.ToString()
-                Dim dateBytes = r.ReadBytes(3)
-                Dim value = New DateTime(1, 1, 1).AddDays(CInt(dateBytes(0)) Or (CInt(dateBytes(1)) << 8) Or (CInt(dateBytes(2)) << 16)).Add(time)
-                If code = &H2B Then value = value.AddMinutes(r.ReadInt16())
-                Return value
-            Case &HE7, &HEF, &HA7, &HAF, &HA5, &HAD
+            Case &HE7
                 Dim maxLength = r.ReadUInt16()
-                Dim isChar = code <> &HA5 AndAlso code <> &HAD
-                If isChar Then r.ReadBytes(5)
-                type = New SqlType(If(isChar, TdsKind.NVarChar, TdsKind.VarBinary)) With {.IsMax = maxLength = &HFFFF}
+                r.ReadBytes(5)
                 Dim bytes As Byte()
                 If maxLength = &HFFFF Then
                     bytes = ReadPlp(r)
@@ -386,17 +307,7 @@ Friend NotInheritable Class TdsConnection
                     Dim length = r.ReadUInt16()
                     bytes = If(length = &HFFFF, Nothing, r.ReadBytes(length))
                 End If
-                If bytes Is Nothing OrElse Not isChar Then Return bytes
-                Return If(code = &HE7 OrElse code = &HEF, Encoding.Unicode.GetString(bytes), Encoding.GetEncoding(28591).GetString(bytes))
-            Case &H63, &H23, &H22
-                r.ReadInt32()
-                If code <> &H22 Then r.ReadBytes(5)
-                type = New SqlType(If(code = &H22, TdsKind.VarBinary, TdsKind.NVarChar)) With {.IsMax = True}
-                Dim length = r.ReadInt32()
-                If length < 0 Then Return Nothing
-                Dim bytes = r.ReadBytes(length)
-                If code = &H22 Then Return bytes
-                Return If(code = &H63, Encoding.Unicode.GetString(bytes), Encoding.GetEncoding(28591).GetString(bytes))
+                Return If(bytes Is Nothing, Nothing, Encoding.Unicode.GetString(bytes))
             Case Else
                 Throw New SqlServerError(8016, 16, "The incoming RPC request has a parameter of TDS type 0x" & code.ToString("X2") & ", which the SQL Server stand-in does not read.")
         End Select

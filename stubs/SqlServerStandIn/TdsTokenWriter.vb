@@ -22,22 +22,15 @@ End Class
 
 Friend Enum TdsKind
     Int
-    BigInt
-    SmallInt
-    TinyInt
-    Bit
     [Decimal]
-    Float
     DateTime
     NVarChar
-    VarBinary
-    Guid
 End Enum
 
 ''' <summary>A SQL Server type as the stand-in sends it: kind plus precision/scale or length.</summary>
 Friend NotInheritable Class SqlType
     Public Kind As TdsKind
-    Public Precision As Byte = 18
+    Public Precision As Byte
     Public Scale As Byte
     Public IsMax As Boolean
 
@@ -45,104 +38,37 @@ Friend NotInheritable Class SqlType
         Me.Kind = kind
     End Sub
 
-    Public ReadOnly Property IsText As Boolean
-        Get
-            Return Kind = TdsKind.NVarChar
-        End Get
-    End Property
-
-    ''' <summary>Type from a T-SQL or SQLite declared type such as "DECIMAL(18,2)" or "NVARCHAR(MAX)".</summary>
+    ''' <summary>Type from a declared type such as "DECIMAL(18,3)" or "NVARCHAR(-1)" (NVARCHAR(MAX)); Nothing when there is none.</summary>
     Public Shared Function Parse(decl As String) As SqlType
         If String.IsNullOrWhiteSpace(decl) Then Return Nothing
         Dim name = decl.Trim()
         Dim args As String() = {}
         Dim open = name.IndexOf("("c)
         If open >= 0 Then
-            Dim close = name.LastIndexOf(")"c)
-            args = name.Substring(open + 1, If(close > open, close, name.Length) - open - 1).Split(","c)
+            args = name.Substring(open + 1).TrimEnd(")"c).Split(","c)
             name = name.Substring(0, open).Trim()
         End If
-        Dim result As SqlType
         Select Case name.ToUpperInvariant()
-            Case "INT", "INTEGER" : result = New SqlType(TdsKind.Int)
-            Case "BIGINT" : result = New SqlType(TdsKind.BigInt)
-            Case "SMALLINT" : result = New SqlType(TdsKind.SmallInt)
-            Case "TINYINT" : result = New SqlType(TdsKind.TinyInt)
-            Case "BIT", "BOOLEAN" : result = New SqlType(TdsKind.Bit)
-            Case "DECIMAL", "NUMERIC"
-                result = New SqlType(TdsKind.Decimal)
-                If args.Length > 0 Then result.Precision = CByte(Math.Min(38, Math.Max(1, ParseInt(args(0), 18))))
-                If args.Length > 1 Then result.Scale = CByte(Math.Min(result.Precision, Math.Max(0, ParseInt(args(1), 0))))
-            Case "MONEY" : result = New SqlType(TdsKind.Decimal) With {.Precision = 19, .Scale = 4}
-            Case "SMALLMONEY" : result = New SqlType(TdsKind.Decimal) With {.Precision = 10, .Scale = 4}
-            Case "FLOAT", "REAL", "DOUBLE" : result = New SqlType(TdsKind.Float)
-            Case "DATETIME", "DATETIME2", "SMALLDATETIME", "DATE", "DATETIMEOFFSET" : result = New SqlType(TdsKind.DateTime)
-            Case "BINARY", "VARBINARY", "IMAGE", "BLOB", "ROWVERSION", "TIMESTAMP"
-                result = New SqlType(TdsKind.VarBinary) With {.IsMax = IsMaxArg(args) OrElse name.ToUpperInvariant() = "IMAGE"}
-            Case "UNIQUEIDENTIFIER" : result = New SqlType(TdsKind.Guid)
-            Case Else
-                ' CHAR, VARCHAR, NCHAR, NVARCHAR, TEXT, NTEXT, XML, SYSNAME, TIME and anything unknown.
-                result = New SqlType(TdsKind.NVarChar) With {.IsMax = IsMaxArg(args) OrElse name.ToUpperInvariant().EndsWith("TEXT", StringComparison.Ordinal)}
+            Case "INT", "INTEGER" : Return New SqlType(TdsKind.Int)
+            Case "DECIMAL" : Return New SqlType(TdsKind.Decimal) With {.Precision = Byte.Parse(args(0), CultureInfo.InvariantCulture), .Scale = Byte.Parse(args(1), CultureInfo.InvariantCulture)}
+            Case "DATETIME" : Return New SqlType(TdsKind.DateTime)
+            Case Else : Return New SqlType(TdsKind.NVarChar) With {.IsMax = args.Length > 0 AndAlso args(0).Trim() = "-1"}
         End Select
-        Return result
     End Function
 
-    Private Shared Function IsMaxArg(args As String()) As Boolean
-        Return args.Length > 0 AndAlso (args(0).Trim().Equals("MAX", StringComparison.OrdinalIgnoreCase) OrElse ParseInt(args(0), 0) < 0 OrElse ParseInt(args(0), 0) > 4000)
-    End Function
-
-    Private Shared Function ParseInt(text As String, fallback As Integer) As Integer
-        Dim value As Integer
-        Return If(Integer.TryParse(text.Trim(), NumberStyles.Integer, CultureInfo.InvariantCulture, value), value, fallback)
-    End Function
-
-    ''' <summary>Type of a .NET value, for columns and variables that carry no declared type.</summary>
-    Public Shared Function OfValue(value As Object) As SqlType
-        If TypeOf value Is Long OrElse TypeOf value Is Integer OrElse TypeOf value Is Short OrElse TypeOf value Is Byte Then Return New SqlType(TdsKind.Int)
-        If TypeOf value Is Double OrElse TypeOf value Is Single Then Return New SqlType(TdsKind.Float)
-        If TypeOf value Is Decimal Then Return New SqlType(TdsKind.Decimal) With {.Precision = 38, .Scale = CByte(Math.Min(38, (Decimal.GetBits(CDec(value))(3) >> 16) And &HFF))}
-        If TypeOf value Is Boolean Then Return New SqlType(TdsKind.Bit)
-        If TypeOf value Is DateTime Then Return New SqlType(TdsKind.DateTime)
-        If TypeOf value Is Byte() Then Return New SqlType(TdsKind.VarBinary)
-        If TypeOf value Is Guid Then Return New SqlType(TdsKind.Guid)
-        Return New SqlType(TdsKind.NVarChar)
-    End Function
-
-    ''' <summary>Converts a stored or computed value to what this type sends; Nothing for NULL.</summary>
+    ''' <summary>Converts a value as SQLite stores it to what this type sends; Nothing for NULL.</summary>
     Public Function Convert(value As Object) As Object
         If value Is Nothing OrElse TypeOf value Is DBNull Then Return Nothing
         Dim inv = CultureInfo.InvariantCulture
         Select Case Kind
-            Case TdsKind.Int, TdsKind.BigInt, TdsKind.SmallInt, TdsKind.TinyInt
-                If TypeOf value Is String Then Return Long.Parse(CStr(value).Trim(), NumberStyles.Integer, inv)
-                If TypeOf value Is Double OrElse TypeOf value Is Decimal Then Return CLng(Math.Truncate(System.Convert.ToDecimal(value)))
-                Return System.Convert.ToInt64(value, inv)
-            Case TdsKind.Bit
-                If TypeOf value Is String Then
-                    Dim text = CStr(value).Trim()
-                    Return text = "1" OrElse text.Equals("true", StringComparison.OrdinalIgnoreCase)
-                End If
-                Return System.Convert.ToDouble(value, inv) <> 0
+            Case TdsKind.Int
+                Return System.Convert.ToInt32(value, inv)
             Case TdsKind.Decimal
-                Dim d = If(TypeOf value Is String, Decimal.Parse(CStr(value), NumberStyles.Float, inv), System.Convert.ToDecimal(value, inv))
-                Return Math.Round(d, Scale, MidpointRounding.AwayFromZero)
-            Case TdsKind.Float
-                Return System.Convert.ToDouble(value, inv)
+                Return Math.Round(System.Convert.ToDecimal(value, inv), Scale, MidpointRounding.AwayFromZero)
             Case TdsKind.DateTime
                 If TypeOf value Is DateTime Then Return value
                 Return DateTime.Parse(CStr(value), inv, DateTimeStyles.AllowWhiteSpaces)
-            Case TdsKind.VarBinary
-                If TypeOf value Is Byte() Then Return value
-                If TypeOf value Is Guid Then Return DirectCast(value, Guid).ToByteArray()
-                Return Encoding.Unicode.GetBytes(System.Convert.ToString(value, inv))
-            Case TdsKind.Guid
-                If TypeOf value Is Guid Then Return value
-                If TypeOf value Is Byte() Then Return New Guid(DirectCast(value, Byte()))
-                Return New Guid(CStr(value).Trim())
             Case Else
-                If TypeOf value Is DateTime Then Return DirectCast(value, DateTime).ToString("yyyy-MM-dd HH:mm:ss.fff", inv)
-                If TypeOf value Is Boolean Then Return If(CBool(value), "1", "0")
-                If TypeOf value Is Byte() Then Return BitConverter.ToString(DirectCast(value, Byte())).Replace("-", "")
                 Return System.Convert.ToString(value, inv)
         End Select
     End Function
@@ -172,13 +98,6 @@ Friend NotInheritable Class TdsTokenWriter
         _w.Flush()
         Return _ms.ToArray()
     End Function
-
-    Public ReadOnly Property Length As Long
-        Get
-            _w.Flush()
-            Return _ms.Length
-        End Get
-    End Property
 
     Private Sub BVarChar(text As String)
         _w.Write(CByte(text.Length))
@@ -253,17 +172,6 @@ Friend NotInheritable Class TdsTokenWriter
         _w.Write(value)
     End Sub
 
-    Public Sub ReturnValue(ordinal As Integer, name As String, type As SqlType, value As Object)
-        _w.Write(CByte(&HAC))
-        _w.Write(CUShort(ordinal))
-        BVarChar(name)
-        _w.Write(CByte(1))
-        _w.Write(0)
-        _w.Write(CUShort(&H9))
-        TypeInfo(type)
-        Me.Value(type, type.Convert(value))
-    End Sub
-
     Public Sub ColMetadata(columns As List(Of TdsColumn))
         _w.Write(CByte(&H81))
         _w.Write(CUShort(columns.Count))
@@ -292,17 +200,8 @@ Friend NotInheritable Class TdsTokenWriter
     Private Sub TypeInfo(t As SqlType)
         Select Case t.Kind
             Case TdsKind.Int : _w.Write(New Byte() {&H26, 4})
-            Case TdsKind.BigInt : _w.Write(New Byte() {&H26, 8})
-            Case TdsKind.SmallInt : _w.Write(New Byte() {&H26, 2})
-            Case TdsKind.TinyInt : _w.Write(New Byte() {&H26, 1})
-            Case TdsKind.Bit : _w.Write(New Byte() {&H68, 1})
             Case TdsKind.Decimal : _w.Write(New Byte() {&H6A, DecimalLength(t.Precision), t.Precision, t.Scale})
-            Case TdsKind.Float : _w.Write(New Byte() {&H6D, 8})
             Case TdsKind.DateTime : _w.Write(New Byte() {&H6F, 8})
-            Case TdsKind.Guid : _w.Write(New Byte() {&H24, 16})
-            Case TdsKind.VarBinary
-                _w.Write(CByte(&HA5))
-                _w.Write(If(t.IsMax, &HFFFFUS, 8000US))
             Case Else
                 _w.Write(CByte(&HE7))
                 _w.Write(If(t.IsMax, &HFFFFUS, 8000US))
@@ -312,29 +211,24 @@ Friend NotInheritable Class TdsTokenWriter
 
     ''' <summary>Writes a value already converted with <see cref="SqlType.Convert"/> (Nothing for NULL).</summary>
     Private Sub Value(t As SqlType, v As Object)
-        Select Case t.Kind
-            Case TdsKind.NVarChar, TdsKind.VarBinary
-                Dim bytes As Byte() = Nothing
-                If v IsNot Nothing Then bytes = If(t.Kind = TdsKind.VarBinary, DirectCast(v, Byte()), Encoding.Unicode.GetBytes(CStr(v)))
-                If t.IsMax Then
-                    If bytes Is Nothing Then
-                        _w.Write(ULong.MaxValue)
-                        Return
-                    End If
-                    _w.Write(CULng(bytes.Length))
-                    If bytes.Length > 0 Then
-                        _w.Write(bytes.Length)
-                        _w.Write(bytes)
-                    End If
-                    _w.Write(0)
-                ElseIf bytes Is Nothing Then
-                    _w.Write(&HFFFFUS)
-                Else
-                    _w.Write(CUShort(bytes.Length))
+        If t.Kind = TdsKind.NVarChar Then
+            Dim bytes = If(v Is Nothing, Nothing, Encoding.Unicode.GetBytes(CStr(v)))
+            If Not t.IsMax Then
+                _w.Write(If(bytes Is Nothing, &HFFFFUS, CUShort(bytes.Length)))
+                If bytes IsNot Nothing Then _w.Write(bytes)
+            ElseIf bytes Is Nothing Then
+                _w.Write(ULong.MaxValue)
+            Else
+                ' PLP: the total length, one chunk, and the empty chunk that ends it.
+                _w.Write(CULng(bytes.Length))
+                If bytes.Length > 0 Then
+                    _w.Write(bytes.Length)
                     _w.Write(bytes)
                 End If
-                Return
-        End Select
+                _w.Write(0)
+            End If
+            Return
+        End If
         If v Is Nothing Then
             _w.Write(CByte(0))
             Return
@@ -343,24 +237,6 @@ Friend NotInheritable Class TdsTokenWriter
             Case TdsKind.Int
                 _w.Write(CByte(4))
                 _w.Write(CInt(v))
-            Case TdsKind.BigInt
-                _w.Write(CByte(8))
-                _w.Write(CLng(v))
-            Case TdsKind.SmallInt
-                _w.Write(CByte(2))
-                _w.Write(CShort(v))
-            Case TdsKind.TinyInt
-                _w.Write(CByte(1))
-                _w.Write(CByte(v))
-            Case TdsKind.Bit
-                _w.Write(CByte(1))
-                _w.Write(If(CBool(v), CByte(1), CByte(0)))
-            Case TdsKind.Float
-                _w.Write(CByte(8))
-                _w.Write(CDbl(v))
-            Case TdsKind.Guid
-                _w.Write(CByte(16))
-                _w.Write(DirectCast(v, Guid).ToByteArray())
             Case TdsKind.DateTime
                 Dim dt = CDate(v)
                 Dim days = CInt((dt.Date - New DateTime(1900, 1, 1)).TotalDays)
@@ -378,15 +254,14 @@ Friend NotInheritable Class TdsTokenWriter
                 For k = 1 To t.Scale
                     factor *= 10D
                 Next
-                Dim scaled = Decimal.Truncate(Math.Abs(d) * factor)
-                Dim bits = Decimal.GetBits(scaled)
+                Dim bits = Decimal.GetBits(Decimal.Truncate(Math.Abs(d) * factor))
                 Dim length = DecimalLength(t.Precision)
                 _w.Write(length)
                 _w.Write(If(d < 0, CByte(0), CByte(1)))
                 Dim magnitude(15) As Byte
-                BitConverter.GetBytes(bits(0)).CopyTo(magnitude, 0)
-                BitConverter.GetBytes(bits(1)).CopyTo(magnitude, 4)
-                BitConverter.GetBytes(bits(2)).CopyTo(magnitude, 8)
+                For k = 0 To 2
+                    BitConverter.GetBytes(bits(k)).CopyTo(magnitude, 4 * k)
+                Next
                 _w.Write(magnitude, 0, length - 1)
         End Select
     End Sub

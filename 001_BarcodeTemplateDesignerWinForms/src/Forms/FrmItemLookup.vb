@@ -38,7 +38,7 @@ Public Class FrmItemLookup
             End If
         End If
 
-        If currentData IsNot Nothing Then _txtSearch.Text = If(currentData.Barcode, "")
+        _txtSearch.Text = currentData.Barcode
         UpdateButtons()
     End Sub
 
@@ -80,7 +80,7 @@ Public Class FrmItemLookup
     Private Sub RenderPreview()
         Dim data As LabelData = SelectedItemData()
         Dim oldImage As Image = _picPreview.Image
-        _picPreview.Image = If(data Is Nothing OrElse _template Is Nothing, Nothing, _renderer.Render(_template, data))
+        _picPreview.Image = If(data Is Nothing, Nothing, _renderer.Render(_template, data))
         If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 

@@ -695,9 +695,9 @@ Namespace Forms
                 _chkQuickVisible.Checked = element.Visible
                 _chkQuickLocked.Checked = element.Locked
 
-                ' This must be set before SetTextStyleEditors runs. That method reads this Visible
-                ' flag to keep the font name and size editors enabled for barcodes while the bold,
-                ' italic, underline and right-to-left boxes stay disabled.
+                ' SetTextStyleEditors keeps the font name and size editors enabled for barcodes while
+                ' the bold, italic, underline and right-to-left boxes stay disabled. It goes by the
+                ' element's type: this Visible flag reads False while the Quick tab is hidden.
                 _btnQuickBarcodeSettings.Visible = TypeOf element Is BarcodeElement
 
                 If TypeOf element Is TextElement Then
@@ -720,7 +720,7 @@ Namespace Forms
                     SetFontEditorValues("", 8)
                     ' Elements other than text and barcode have no font. The editors show neutral
                     ' values and stay disabled, and SetTextStyleEditors keeps them disabled
-                    ' because the barcode button is hidden.
+                    ' because the element is not a barcode.
                     SelectComboItem(_cmbQuickAlign, ContentAlignment.MiddleLeft)
                     SetFontControlsEnabled(False)
                     SetTextStyleEditors(False, False, False, False, False)
@@ -783,7 +783,7 @@ Namespace Forms
         Private Sub SetTextStyleEditors(enabled As Boolean, bold As Boolean, italic As Boolean, underline As Boolean, rightToLeft As Boolean)
             ' Font controls stay enabled for a barcode even though the style boxes are disabled.
             ' This overrides the enabled state that SetFontEditorValues set from the font name.
-            SetFontControlsEnabled(enabled OrElse _btnQuickBarcodeSettings.Visible)
+            SetFontControlsEnabled(enabled OrElse TypeOf _canvas.SelectedElement Is BarcodeElement)
             _chkQuickBold.Enabled = enabled
             _chkQuickItalic.Enabled = enabled
             _chkQuickUnderline.Enabled = enabled

@@ -34,7 +34,6 @@ Public Class FrmTemplateList
         _txtConnection.Text = settings.SqlConnectionString
         _txtCompanyCode.Text = settings.CompanyCode
         If String.IsNullOrWhiteSpace(_txtConnection.Text) Then LoadSolviLorConnection()
-        _btnSaveCurrent.Enabled = _currentTemplate IsNot Nothing
         UpdateButtons()
     End Sub
 
@@ -116,7 +115,6 @@ Public Class FrmTemplateList
     End Sub
 
     Private Sub SaveCurrentTemplate()
-        If _currentTemplate Is Nothing Then Return
         If String.IsNullOrWhiteSpace(_currentTemplate.TemplateCode) Then
             ShowError("The current template has no template code. Set it in Template Settings first.", True)
             Return

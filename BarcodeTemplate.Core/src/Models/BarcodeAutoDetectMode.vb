@@ -9,8 +9,8 @@ Public Enum BarcodeAutoDetectMode
     ''' <summary>Digits only with a valid check digit: 8 gives EAN-8, 12 UPC-A, 13 EAN-13 and
     ''' 14 ITF-14.</summary>
     RetailNumeric = 1
-    ''' <summary>The retail rules first; then text with characters outside printable ASCII, or
-    ''' longer than 48 characters, gives QR Code, and other text Code 128.</summary>
+    ''' <summary>The retail rules first; then text with characters outside printable ASCII gives
+    ''' QR Code, and other text Code 128.</summary>
     Smart = 2
 End Enum
 End Namespace

@@ -63,7 +63,7 @@ Public Class BarcodeElement
         End If
 
         If mode = BarcodeAutoDetectMode.Smart AndAlso text.Length > 0 Then
-            If text.Length > 48 OrElse text.Any(Function(c) c < " "c OrElse c > "~"c) Then Return BarcodeType.QrCode
+            If text.Any(Function(c) c < " "c OrElse c > "~"c) Then Return BarcodeType.QrCode
             Return BarcodeType.Code128
         End If
 

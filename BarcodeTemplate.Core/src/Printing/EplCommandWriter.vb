@@ -124,10 +124,6 @@ Friend Class EplCommandWriter
         Emit("")
     End Sub
 
-    Private Shared Function Number(value As Integer) As String
-        Return value.ToString(CultureInfo.InvariantCulture)
-    End Function
-
     Private Shared Function Quote(value As String) As String
         Return """" & value.Replace("\", "\\").Replace("""", "\""") & """"
     End Function

@@ -183,6 +183,10 @@ Friend MustInherit Class LabelCommandWriter
         End Try
     End Function
 
+    Protected Shared Function Number(value As Integer) As String
+        Return value.ToString(CultureInfo.InvariantCulture)
+    End Function
+
     Protected Sub Emit(command As String)
         Dim bytes As Byte() = System.Text.Encoding.ASCII.GetBytes(command & vbCrLf)
         _output.Write(bytes, 0, bytes.Length)

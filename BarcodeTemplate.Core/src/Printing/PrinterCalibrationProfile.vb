@@ -8,8 +8,8 @@ Namespace Printing
 ''' that command modes send to the printer.
 ''' </summary>
 Public Class PrinterCalibrationProfile
-    Public Const DefaultProfileName As String = "Default"
-    Public Const DefaultMediaMode As String = "Gap label"
+    Private Const DefaultProfileName As String = "Default"
+    Private Const DefaultMediaMode As String = "Gap label"
 
     Public Property ProfileName As String = DefaultProfileName
     Public Property PrinterName As String = ""

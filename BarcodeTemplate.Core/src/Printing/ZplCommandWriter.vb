@@ -95,10 +95,6 @@ Friend Class ZplCommandWriter
         Return "^FO" & Number(Math.Max(0, x)) & "," & Number(Math.Max(0, y))
     End Function
 
-    Private Shared Function Number(value As Integer) As String
-        Return value.ToString(CultureInfo.InvariantCulture)
-    End Function
-
     ''' <summary>
     ''' ^FH reads _XX as a hex byte, so _, ^ and ~ in the data cannot end the field.
     ''' </summary>

@@ -57,15 +57,13 @@ Public Class BitmapLabelRenderer
 
     Private Sub DrawElement(g As Graphics, element As LabelElement, data As LabelData, dpi As Integer)
         Dim bounds As Rectangle = UnitConverter.MmRectToPixelRect(element.Xmm, element.Ymm, element.WidthMm, element.HeightMm, dpi)
-        Dim angle As Integer = ((CInt(element.Rotation) Mod 360) + 360) Mod 360
-        Dim swap As Boolean = angle = 90 OrElse angle = 270
-        Dim box As New Rectangle(0, 0, If(swap, bounds.Height, bounds.Width), If(swap, bounds.Width, bounds.Height))
+        Dim box As New Rectangle(Point.Empty, ContentSize(element, dpi))
 
         Dim state As GraphicsState = g.Save()
         Try
             ' Whole-pixel translations only, so an unrotated element keeps its exact dots.
             g.TranslateTransform(bounds.X + bounds.Width / 2.0F, bounds.Y + bounds.Height / 2.0F)
-            g.RotateTransform(angle)
+            g.RotateTransform(RotationDegrees(element))
             g.TranslateTransform(-box.Width / 2.0F, -box.Height / 2.0F)
             g.SmoothingMode = SmoothingMode.None
             g.TextRenderingHint = TextRenderingHint.AntiAliasGridFit
@@ -86,26 +84,30 @@ Public Class BitmapLabelRenderer
         End Try
     End Sub
 
+    Private Shared Function RotationDegrees(element As LabelElement) As Integer
+        Return ((CInt(element.Rotation) Mod 360) + 360) Mod 360
+    End Function
+
+    ''' <summary>
+    ''' The size in dots of the box an element's content is laid out in: its box on the page, with
+    ''' width and height swapped at 90 and 270 degrees.
+    ''' </summary>
+    Friend Shared Function ContentSize(element As LabelElement, dpi As Integer) As Size
+        Dim bounds As Rectangle = UnitConverter.MmRectToPixelRect(element.Xmm, element.Ymm, element.WidthMm, element.HeightMm, dpi)
+        If RotationDegrees(element) Mod 180 = 90 Then Return New Size(bounds.Height, bounds.Width)
+        Return bounds.Size
+    End Function
+
 #Region "Text"
 
     Private Sub DrawText(g As Graphics, element As TextElement, data As LabelData, box As Rectangle, dpi As Integer)
         Dim text As String = _resolver.Resolve(element.TextExpression, data)
         If String.IsNullOrEmpty(text) OrElse box.Width <= 0 OrElse box.Height <= 0 Then Return
 
-        Dim style As FontStyle = FontStyle.Regular
-        If element.Bold Then style = style Or FontStyle.Bold
-        If element.Italic Then style = style Or FontStyle.Italic
-        If element.Underline Then style = style Or FontStyle.Underline
-
-        Using format As StringFormat = CreateTextFormat(element.TextAlign, element.RightToLeft)
-            Dim sizePt As Single = Math.Max(1.0F, element.FontSizePt)
-            If element.AutoFitMode <> TextAutoFitMode.None Then
-                If element.AutoFitMode = TextAutoFitMode.ShrinkToFit Then format.FormatFlags = format.FormatFlags Or StringFormatFlags.NoWrap
-                If element.MaxFontSizePt > 0 Then sizePt = Math.Min(sizePt, element.MaxFontSizePt)
-                sizePt = FitFontSize(g, text, element.FontName, style, sizePt, Math.Max(1.0F, element.MinFontSizePt), box, format, dpi)
-            End If
-
-            Using font As Font = CreateFont(element.FontName, sizePt, style, dpi)
+        Using format As StringFormat = CreateTextFormat(element, element.AutoFitMode)
+            Dim fits As Boolean
+            Dim sizePt As Single = FitFontSize(g, text, element, element.AutoFitMode, format, box.Size, dpi, fits)
+            Using font As Font = CreateFont(element.FontName, sizePt, TextStyle(element), dpi)
                 Using brush As New SolidBrush(ParseColor(element.ForeColor, Color.Black))
                     g.SetClip(box, CombineMode.Intersect)
                     g.DrawString(text, font, brush, box, format)
@@ -115,36 +117,51 @@ Public Class BitmapLabelRenderer
     End Sub
 
     ''' <summary>
-    ''' The largest size from startPt down to minPt, in half-point steps, at which the text fits
-    ''' the box: wrapped to the box width, or on its own lines when the format has NoWrap.
+    ''' The point size the text is drawn at in the auto-fit mode, and whether it fits the box there:
+    ''' wrapped to the box width, or on its own lines for ShrinkToFit. Without auto fit that is
+    ''' FontSizePt; with it, the largest size from FontSizePt (at most MaxFontSizePt) down to
+    ''' MinFontSizePt, in half-point steps, at which the text fits.
     ''' </summary>
-    Private Shared Function FitFontSize(g As Graphics, text As String, fontName As String, style As FontStyle,
-                                        startPt As Single, minPt As Single, box As Rectangle, format As StringFormat, dpi As Integer) As Single
-        Dim sizePt As Single = startPt
-        Dim noWrap As Boolean = (format.FormatFlags And StringFormatFlags.NoWrap) <> 0
+    Friend Shared Function FitFontSize(g As Graphics, text As String, element As TextElement, mode As TextAutoFitMode, format As StringFormat,
+                                       box As Size, dpi As Integer, ByRef fits As Boolean) As Single
+        Dim sizePt As Single = Math.Max(1.0F, element.FontSizePt)
+        Dim minPt As Single = sizePt
+        If mode <> TextAutoFitMode.None Then
+            If element.MaxFontSizePt > 0 Then sizePt = Math.Min(sizePt, element.MaxFontSizePt)
+            minPt = Math.Min(sizePt, Math.Max(1.0F, element.MinFontSizePt))
+        End If
         Do
-            Using font As Font = CreateFont(fontName, sizePt, style, dpi)
-                Dim needed As SizeF = If(noWrap, g.MeasureString(text, font, New PointF(0, 0), format), g.MeasureString(text, font, box.Width, format))
-                If needed.Width <= box.Width AndAlso needed.Height <= box.Height Then Return sizePt
+            Using font As Font = CreateFont(element.FontName, sizePt, TextStyle(element), dpi)
+                Dim needed As SizeF = If(mode = TextAutoFitMode.ShrinkToFit, g.MeasureString(text, font, New PointF(0, 0), format), g.MeasureString(text, font, box.Width, format))
+                fits = needed.Width <= box.Width AndAlso needed.Height <= box.Height
             End Using
-            If sizePt <= minPt Then Return minPt
+            If fits OrElse sizePt <= minPt Then Return sizePt
             sizePt = Math.Max(minPt, sizePt - 0.5F)
         Loop
     End Function
 
+    Private Shared Function TextStyle(element As TextElement) As FontStyle
+        Dim style As FontStyle = FontStyle.Regular
+        If element.Bold Then style = style Or FontStyle.Bold
+        If element.Italic Then style = style Or FontStyle.Italic
+        If element.Underline Then style = style Or FontStyle.Underline
+        Return style
+    End Function
+
     ''' <summary>
     ''' Right-to-left text keeps the visual alignment it asks for: Left stays on the left.
+    ''' ShrinkToFit keeps the text on its own lines.
     ''' </summary>
-    Private Shared Function CreateTextFormat(align As ContentAlignment, rightToLeft As Boolean) As StringFormat
+    Friend Shared Function CreateTextFormat(element As TextElement, mode As TextAutoFitMode) As StringFormat
         Dim format As New StringFormat()
         Dim horizontal As StringAlignment = StringAlignment.Near
-        Select Case align
+        Select Case element.TextAlign
             Case ContentAlignment.TopCenter, ContentAlignment.MiddleCenter, ContentAlignment.BottomCenter
                 horizontal = StringAlignment.Center
             Case ContentAlignment.TopRight, ContentAlignment.MiddleRight, ContentAlignment.BottomRight
                 horizontal = StringAlignment.Far
         End Select
-        Select Case align
+        Select Case element.TextAlign
             Case ContentAlignment.TopLeft, ContentAlignment.TopCenter, ContentAlignment.TopRight
                 format.LineAlignment = StringAlignment.Near
             Case ContentAlignment.BottomLeft, ContentAlignment.BottomCenter, ContentAlignment.BottomRight
@@ -152,7 +169,8 @@ Public Class BitmapLabelRenderer
             Case Else
                 format.LineAlignment = StringAlignment.Center
         End Select
-        If rightToLeft Then
+        If mode = TextAutoFitMode.ShrinkToFit Then format.FormatFlags = format.FormatFlags Or StringFormatFlags.NoWrap
+        If element.RightToLeft Then
             format.FormatFlags = format.FormatFlags Or StringFormatFlags.DirectionRightToLeft
             If horizontal <> StringAlignment.Center Then horizontal = If(horizontal = StringAlignment.Near, StringAlignment.Far, StringAlignment.Near)
         End If
@@ -187,20 +205,7 @@ Public Class BitmapLabelRenderer
         Dim value As String = _resolver.Resolve(element.ValueExpression, data)
         Dim symbology As BarcodeType = element.EffectiveSymbology(value)
 
-        ' The generator sizes its text in points on a 96 dpi canvas; this scale gives the
-        ' element's point size at the page DPI.
-        Dim options As New BarcodeOptions() With {
-            .Width = box.Width,
-            .Height = box.Height,
-            .Margin = Math.Max(0, element.QuietZonePixels),
-            .ShowText = element.ShowText,
-            .FontName = If(String.IsNullOrWhiteSpace(element.FontName), "Arial", element.FontName),
-            .FontSize = Math.Max(1, CInt(Math.Round(Math.Max(1.0F, element.FontSize) * dpi / 96.0F))),
-            .VisualStyle = element.VisualStyle,
-            .AutoCheckDigit = element.AutoCheckDigit
-        }
-
-        Dim response As BarcodeResponse(Of Byte()) = Generator.GeneratePngBytes(value, symbology, options)
+        Dim response As BarcodeResponse(Of Byte()) = Generator.GeneratePngBytes(value, symbology, CreateBarcodeOptions(element, box.Size, dpi))
         If Not response.Success Then
             DrawErrorBox(g, box, symbology.ToString() & ": " & response.ErrorInfo.Message, dpi)
             Return
@@ -214,6 +219,23 @@ Public Class BitmapLabelRenderer
             End Using
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The options a barcode element is drawn with in a box of size dots. The generator sizes its
+    ''' text in points on a 96 dpi canvas; this scale gives the element's point size at the DPI.
+    ''' </summary>
+    Friend Shared Function CreateBarcodeOptions(element As BarcodeElement, size As Size, dpi As Integer) As BarcodeOptions
+        Return New BarcodeOptions() With {
+            .Width = size.Width,
+            .Height = size.Height,
+            .Margin = Math.Max(0, element.QuietZonePixels),
+            .ShowText = element.ShowText,
+            .FontName = If(String.IsNullOrWhiteSpace(element.FontName), "Arial", element.FontName),
+            .FontSize = Math.Max(1, CInt(Math.Round(Math.Max(1.0F, element.FontSize) * dpi / 96.0F))),
+            .VisualStyle = element.VisualStyle,
+            .AutoCheckDigit = element.AutoCheckDigit
+        }
+    End Function
 
     ''' <summary>
     ''' A red frame with a cross and the reason, so a refused value cannot pass unseen.

@@ -11,8 +11,6 @@ Namespace Serialization
 ''' travels inside its element, so the file needs nothing beside it.
 ''' </summary>
 Public Class XmlTemplateSerializer
-    Private Const FormatVersion As String = "1"
-
     ''' <summary>
     ''' Node names of the element kinds; the map works in both directions.
     ''' </summary>
@@ -27,7 +25,7 @@ Public Class XmlTemplateSerializer
     Public Function Serialize(template As LabelTemplate) As String
         If template Is Nothing Then Throw New ArgumentNullException(NameOf(template))
 
-        Dim root As New XElement("LabelTemplate", New XAttribute("Version", FormatVersion))
+        Dim root As New XElement("LabelTemplate")
         WriteProperties(root, template)
         If template.Page IsNot Nothing Then
             Dim pageNode As New XElement("Page")

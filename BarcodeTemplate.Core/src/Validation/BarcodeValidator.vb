@@ -45,9 +45,8 @@ Public Class BarcodeValidator
         End If
 
         Dim symbology As BarcodeType = element.EffectiveSymbology(value)
-        Dim width As Integer, height As Integer
-        BoxDots(element, dpi, width, height)
-        Dim options As BarcodeOptions = CreateOptions(element, width, height, dpi)
+        Dim box As Size = BitmapLabelRenderer.ContentSize(element, dpi)
+        Dim options As BarcodeOptions = BitmapLabelRenderer.CreateBarcodeOptions(element, box, dpi)
         Dim accepted As BarcodeResponse(Of Boolean) = Generator.Validate(value, symbology, options)
         If Not accepted.Success Then
             issues.Add(Issue(PreflightIssueSeverity.Error, String.Format(CultureInfo.InvariantCulture, "{0} refuses the value ""{1}"": {2}", symbology, value, accepted.ErrorInfo.Message)))
@@ -66,8 +65,10 @@ Public Class BarcodeValidator
 
         Dim size As SymbolSize = MeasureSymbol(element, data)
         If size Is Nothing Then Return issues
-        Dim quiet As Integer = EffectiveQuietZone(element, size)
-        Dim barDots As Integer = ModuleDots(size, width, height, quiet)
+        ' The quiet zone the generator draws: CompactThermal caps a linear one at 4 dots.
+        Dim quiet As Integer = Math.Max(0, element.QuietZonePixels)
+        If size.Linear AndAlso element.VisualStyle = BarcodeVisualStyle.CompactThermal Then quiet = Math.Min(quiet, 4)
+        Dim barDots As Integer = ModuleDots(size, box, quiet)
         If barDots < MinDots(MinModuleMm, dpi) Then
             issues.Add(Issue(PreflightIssueSeverity.Warning, String.Format(CultureInfo.InvariantCulture,
                 "Bars are {0:0.00} mm wide ({1} dot(s) at {2} dpi); at least {3:0.00} mm is needed to scan reliably. Widen the barcode.",
@@ -90,7 +91,7 @@ Public Class BarcodeValidator
     Friend Function MeasureSymbol(element As BarcodeElement, data As LabelData) As SymbolSize
         Dim value As String = _resolver.Resolve(element.ValueExpression, data)
         If String.IsNullOrWhiteSpace(value) Then Return Nothing
-        Dim pattern As BarcodeResponse(Of String) = Generator.GenerateRawPattern(value, element.EffectiveSymbology(value), CreateOptions(element, 1, 1, 96))
+        Dim pattern As BarcodeResponse(Of String) = Generator.GenerateRawPattern(value, element.EffectiveSymbology(value), BitmapLabelRenderer.CreateBarcodeOptions(element, New Size(1, 1), 96))
         If Not pattern.Success OrElse String.IsNullOrEmpty(pattern.Value) Then Return Nothing
         Dim rows As String() = pattern.Value.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
         Return New SymbolSize() With {.Linear = rows.Length = 1, .Columns = rows(0).Length, .Rows = rows.Length}
@@ -100,53 +101,17 @@ Public Class BarcodeValidator
     ''' Whole dots per module, as the generator lays the symbol out: bars share the width, and a
     ''' matrix keeps square modules. The human-readable text band is not counted.
     ''' </summary>
-    Friend Shared Function ModuleDots(size As SymbolSize, width As Integer, height As Integer, quiet As Integer) As Integer
-        Dim across As Integer = Math.Max(0, width - 2 * quiet) \ size.Columns
+    Friend Shared Function ModuleDots(size As SymbolSize, box As Size, quiet As Integer) As Integer
+        Dim across As Integer = Math.Max(0, box.Width - 2 * quiet) \ size.Columns
         If size.Linear Then Return across
-        Return Math.Min(across, Math.Max(0, height - 2 * quiet) \ size.Rows)
+        Return Math.Min(across, Math.Max(0, box.Height - 2 * quiet) \ size.Rows)
     End Function
-
-    ''' <summary>
-    ''' The quiet zone the generator draws: CompactThermal caps a linear one at 4 dots.
-    ''' </summary>
-    Friend Shared Function EffectiveQuietZone(element As BarcodeElement, size As SymbolSize) As Integer
-        Dim quiet As Integer = Math.Max(0, element.QuietZonePixels)
-        If size.Linear AndAlso element.VisualStyle = BarcodeVisualStyle.CompactThermal Then quiet = Math.Min(quiet, 4)
-        Return quiet
-    End Function
-
-    ''' <summary>
-    ''' The box in dots as the renderer gives it to the generator, turned at 90 and 270 degrees.
-    ''' </summary>
-    Friend Shared Sub BoxDots(element As LabelElement, dpi As Integer, ByRef width As Integer, ByRef height As Integer)
-        Dim bounds As Rectangle = UnitConverter.MmRectToPixelRect(element.Xmm, element.Ymm, element.WidthMm, element.HeightMm, dpi)
-        Dim angle As Integer = ((CInt(element.Rotation) Mod 360) + 360) Mod 360
-        Dim swap As Boolean = angle = 90 OrElse angle = 270
-        width = If(swap, bounds.Height, bounds.Width)
-        height = If(swap, bounds.Width, bounds.Height)
-    End Sub
 
     ''' <summary>
     ''' Whole dots covering at least mm: 0.25 mm is 2 dots at 203 dpi.
     ''' </summary>
     Friend Shared Function MinDots(mm As Decimal, dpi As Integer) As Integer
         Return CInt(Math.Ceiling(mm * dpi / 25.4D - 0.01D))
-    End Function
-
-    ''' <summary>
-    ''' The options BitmapLabelRenderer draws the element with.
-    ''' </summary>
-    Private Shared Function CreateOptions(element As BarcodeElement, width As Integer, height As Integer, dpi As Integer) As BarcodeOptions
-        Return New BarcodeOptions() With {
-            .Width = Math.Max(1, width),
-            .Height = Math.Max(1, height),
-            .Margin = Math.Max(0, element.QuietZonePixels),
-            .ShowText = element.ShowText,
-            .FontName = If(String.IsNullOrWhiteSpace(element.FontName), "Arial", element.FontName),
-            .FontSize = Math.Max(1, CInt(Math.Round(Math.Max(1.0F, element.FontSize) * dpi / 96.0F))),
-            .VisualStyle = element.VisualStyle,
-            .AutoCheckDigit = element.AutoCheckDigit
-        }
     End Function
 
     Private Shared Function Issue(severity As PreflightIssueSeverity, message As String) As PreflightIssue

@@ -5,10 +5,9 @@ Imports BarcodeTemplate.Core.Rendering
 
 Namespace Validation
 ''' <summary>
-''' Mends in place what the preflight finds and can be mended without changing what the label
-''' says: page defaults, repeated Ids and names, text auto fit and Arabic layout, barcode quiet
-''' zones and widths, decorative borders, and elements off the print area. Whatever the preflight
-''' still finds afterwards is listed in Warnings.
+''' Mends in place what the preflight QA dialog offers to: right to left for Arabic text, repeated
+''' Ids and names, DPI and page defaults, unlocked decorative borders and barcode quiet zones.
+''' Whatever the preflight still finds afterwards is listed in Warnings.
 ''' </summary>
 Public Class TemplateAutoFixer
     Private ReadOnly _resolver As New TemplateVariableResolver()
@@ -22,18 +21,16 @@ Public Class TemplateAutoFixer
         FixPage(template, result)
         If template.Elements Is Nothing Then template.Elements = New List(Of LabelElement)()
         FixIdsAndNames(template, result)
-        Dim page As LabelPage = template.Page
         For Each element As LabelElement In template.Elements
             If element Is Nothing OrElse Not element.Visible Then Continue For
             If TypeOf element Is TextElement Then
-                FixText(DirectCast(element, TextElement), data, page.Dpi, result)
+                FixRightToLeft(DirectCast(element, TextElement), data, result)
             ElseIf TypeOf element Is BarcodeElement Then
-                FixBarcode(DirectCast(element, BarcodeElement), page, data, result)
+                FixQuietZone(DirectCast(element, BarcodeElement), template.Page.Dpi, data, result)
             ElseIf TypeOf element Is RectangleElement AndAlso Not element.Locked AndAlso String.IsNullOrWhiteSpace(DirectCast(element, RectangleElement).FillColor) Then
                 element.Locked = True
                 result.Changes.Add(PreflightIssue.Caption(element) & ": border locked so it cannot be moved by accident.")
             End If
-            MoveInside(page, element, result)
         Next
 
         For Each issue As PreflightIssue In New PreflightValidator().Run(template, sampleList).Issues
@@ -106,11 +103,11 @@ Public Class TemplateAutoFixer
     End Sub
 
     ''' <summary>
-    ''' Text that overflows for some label gets the auto fit that fits it on every label, shrinking
-    ''' on one line first, then wrapping. Right to left is turned on when the text is Arabic on
-    ''' every label that has it; text Arabic for some samples only is left as it is.
+    ''' Right to left is turned on when the text is Arabic on every label that has it; text Arabic
+    ''' for some samples only is left as it is.
     ''' </summary>
-    Private Sub FixText(element As TextElement, data As List(Of LabelData), dpi As Integer, result As TemplateAutoFixResult)
+    Private Sub FixRightToLeft(element As TextElement, data As List(Of LabelData), result As TemplateAutoFixResult)
+        If element.RightToLeft Then Return
         Dim texts As List(Of String)
         If TemplateValidator.IsFixedText(element) Then
             texts = New List(Of String) From {If(element.TextExpression, "")}
@@ -118,104 +115,30 @@ Public Class TemplateAutoFixer
             texts = data.Select(Function(d) _resolver.Resolve(element.TextExpression, d)).ToList()
         End If
         texts = texts.Where(Function(t) Not String.IsNullOrEmpty(t)).ToList()
-        If texts.Count = 0 Then Return
-
-        If Not texts.All(Function(t) TextLayoutCheck.Fits(element, t, element.AutoFitMode, dpi)) Then
-            For Each mode As TextAutoFitMode In {TextAutoFitMode.ShrinkToFit, TextAutoFitMode.ReduceFontToFit}
-                If mode <> element.AutoFitMode AndAlso texts.All(Function(t) TextLayoutCheck.Fits(element, t, mode, dpi)) Then
-                    element.AutoFitMode = mode
-                    result.Changes.Add(PreflightIssue.Caption(element) & ": auto fit set to " & mode.ToString() & " so the text fits on every label.")
-                    Exit For
-                End If
-            Next
-        End If
-        If Not element.RightToLeft AndAlso texts.All(AddressOf TextLayoutCheck.StartsArabic) Then
+        If texts.Count > 0 AndAlso texts.All(AddressOf TemplateValidator.StartsArabic) Then
             element.RightToLeft = True
             result.Changes.Add(PreflightIssue.Caption(element) & ": right-to-left layout turned on for its Arabic text.")
         End If
     End Sub
 
     ''' <summary>
-    ''' Raises a quiet zone below the minimum, then widens a linear barcode along its bars until
-    ''' every sample's symbol that can fit the print area gets bars of at least the minimum width.
-    ''' If a label that scanned before would no longer scan, the element is put back as it was.
+    ''' Raises a quiet zone below the minimum, unless the wider zone would leave a sample's bars,
+    ''' wide enough to scan before, too narrow.
     ''' </summary>
-    Private Shared Sub FixBarcode(element As BarcodeElement, page As LabelPage, data As List(Of LabelData), result As TemplateAutoFixResult)
+    Private Shared Sub FixQuietZone(element As BarcodeElement, dpi As Integer, data As List(Of LabelData), result As TemplateAutoFixResult)
+        If element.VisualStyle = BarcodeVisualStyle.CompactThermal Then Return
         Dim validator As New BarcodeValidator()
         Dim sizes As List(Of SymbolSize) = data.Select(Function(d) validator.MeasureSymbol(element, d)).Where(Function(s) s IsNot Nothing).ToList()
         If sizes.Count = 0 Then Return
-        Dim dpi As Integer = page.Dpi
+        Dim minQuiet As Integer = BarcodeValidator.MinDots(If(sizes.All(Function(s) s.Linear), BarcodeValidator.MinLinearQuietZoneMm, BarcodeValidator.MinMatrixQuietZoneMm), dpi)
+        If element.QuietZonePixels >= minQuiet Then Return
+
+        Dim box As Size = BitmapLabelRenderer.ContentSize(element, dpi)
         Dim minModule As Integer = BarcodeValidator.MinDots(BarcodeValidator.MinModuleMm, dpi)
-        Dim before As Boolean() = sizes.Select(Function(s) Scannable(element, s, dpi, minModule)).ToArray()
-        Dim saved As Decimal() = {element.Xmm, element.Ymm, element.WidthMm, element.HeightMm, element.QuietZonePixels}
-        Dim changes As New List(Of String)()
-
-        Dim linear As Boolean = sizes.All(Function(s) s.Linear)
-        Dim minQuiet As Integer = BarcodeValidator.MinDots(If(linear, BarcodeValidator.MinLinearQuietZoneMm, BarcodeValidator.MinMatrixQuietZoneMm), dpi)
-        If element.VisualStyle <> BarcodeVisualStyle.CompactThermal AndAlso element.QuietZonePixels < minQuiet Then
-            changes.Add(String.Format(CultureInfo.InvariantCulture, "{0}: quiet zone raised from {1} to {2} dots.", PreflightIssue.Caption(element), element.QuietZonePixels, minQuiet))
-            element.QuietZonePixels = minQuiet
-        End If
-
-        If linear Then
-            Dim angle As Integer = ((CInt(element.Rotation) Mod 360) + 360) Mod 360
-            Dim vertical As Boolean = angle = 90 OrElse angle = 270
-            Dim areaStart As Decimal = If(vertical, page.PrintMarginTopMm, page.PrintMarginLeftMm)
-            Dim areaLength As Decimal = If(vertical, page.HeightMm - page.PrintMarginTopMm - page.PrintMarginBottomMm, page.WidthMm - page.PrintMarginLeftMm - page.PrintMarginRightMm)
-            Dim quiet As Integer = BarcodeValidator.EffectiveQuietZone(element, sizes(0))
-            ' Whole tenths of a millimetre and one more, so rounding to dots never comes up short.
-            Dim needs As List(Of Decimal) = sizes.Select(Function(s) Math.Ceiling((s.Columns * minModule + 2 * quiet) * 254D / dpi) / 10D + 0.1D).Where(Function(mm) mm <= areaLength).ToList()
-            Dim length As Decimal = If(vertical, element.HeightMm, element.WidthMm)
-            If needs.Count > 0 AndAlso needs.Max() > length Then
-                Dim target As Decimal = needs.Max()
-                Dim start As Decimal = If(vertical, element.Ymm, element.Xmm) - (target - length) / 2D
-                start = Math.Round(Math.Max(areaStart, Math.Min(start, areaStart + areaLength - target)), 2, MidpointRounding.AwayFromZero)
-                If vertical Then
-                    element.Ymm = start : element.HeightMm = target
-                Else
-                    element.Xmm = start : element.WidthMm = target
-                End If
-                changes.Add(String.Format(CultureInfo.InvariantCulture, "{0}: widened from {1:0.##} to {2:0.##} mm so its bars are at least {3:0.00} mm.",
-                                          PreflightIssue.Caption(element), length, target, BarcodeValidator.MinModuleMm))
-            End If
-        End If
-
-        For i As Integer = 0 To sizes.Count - 1
-            If before(i) AndAlso Not Scannable(element, sizes(i), dpi, minModule) Then
-                element.Xmm = saved(0) : element.Ymm = saved(1) : element.WidthMm = saved(2) : element.HeightMm = saved(3) : element.QuietZonePixels = CInt(saved(4))
-                Return
-            End If
-        Next
-        result.Changes.AddRange(changes)
-    End Sub
-
-    Private Shared Function Scannable(element As BarcodeElement, size As SymbolSize, dpi As Integer, minModule As Integer) As Boolean
-        Dim width As Integer, height As Integer
-        BarcodeValidator.BoxDots(element, dpi, width, height)
-        Return BarcodeValidator.ModuleDots(size, width, height, BarcodeValidator.EffectiveQuietZone(element, size)) >= minModule
-    End Function
-
-    ''' <summary>
-    ''' Moves the element into the page less its margins, shrinking it only when it is larger than
-    ''' that area. Lines may keep a zero width or height; other elements keep at least 0.5 mm.
-    ''' </summary>
-    Private Shared Sub MoveInside(page As LabelPage, element As LabelElement, result As TemplateAutoFixResult)
-        Dim left As Decimal = page.PrintMarginLeftMm, top As Decimal = page.PrintMarginTopMm
-        Dim width As Decimal = page.WidthMm - left - page.PrintMarginRightMm
-        Dim height As Decimal = page.HeightMm - top - page.PrintMarginBottomMm
-        If width <= 0D OrElse height <= 0D Then
-            ' The margins leave no room: the page itself is the area.
-            left = 0D : top = 0D : width = page.WidthMm : height = page.HeightMm
-        End If
-        Dim minSize As Decimal = If(TypeOf element Is LineElement, 0D, 0.5D)
-        Dim w As Decimal = Math.Min(width, Math.Max(minSize, element.WidthMm))
-        Dim h As Decimal = Math.Min(height, Math.Max(minSize, element.HeightMm))
-        If TypeOf element Is LineElement AndAlso w = 0D AndAlso h = 0D Then w = Math.Min(width, 1D)
-        Dim x As Decimal = Math.Max(left, Math.Min(element.Xmm, left + width - w))
-        Dim y As Decimal = Math.Max(top, Math.Min(element.Ymm, top + height - h))
-        If x = element.Xmm AndAlso y = element.Ymm AndAlso w = element.WidthMm AndAlso h = element.HeightMm Then Return
-        element.Xmm = x : element.Ymm = y : element.WidthMm = w : element.HeightMm = h
-        result.Changes.Add(PreflightIssue.Caption(element) & ": moved inside the page's print area.")
+        If sizes.Any(Function(s) BarcodeValidator.ModuleDots(s, box, element.QuietZonePixels) >= minModule AndAlso
+                                 BarcodeValidator.ModuleDots(s, box, minQuiet) < minModule) Then Return
+        result.Changes.Add(String.Format(CultureInfo.InvariantCulture, "{0}: quiet zone raised from {1} to {2} dots.", PreflightIssue.Caption(element), element.QuietZonePixels, minQuiet))
+        element.QuietZonePixels = minQuiet
     End Sub
 
     ''' <summary>

@@ -1,3 +1,4 @@
+Imports System.Drawing.Text
 Imports BarcodeTemplate.Core.Data
 Imports BarcodeTemplate.Core.Models
 Imports BarcodeTemplate.Core.Rendering
@@ -95,15 +96,46 @@ Public Class TemplateValidator
     Friend Shared Function CheckText(element As TextElement, text As String, dpi As Integer) As List(Of PreflightIssue)
         Dim issues As New List(Of PreflightIssue)()
         If String.IsNullOrEmpty(text) Then Return issues
-        If Not TextLayoutCheck.Fits(element, text, element.AutoFitMode, dpi) Then
+        Dim sizePt As Single
+        If Not Fits(element, text, dpi, sizePt) Then
             Dim advice As String = If(element.AutoFitMode = TextAutoFitMode.None, "turn on auto fit or enlarge the box", "enlarge the box or shorten the text")
             issues.Add(PreflightIssue.Create(PreflightIssueSeverity.Warning, "Text", element, String.Format(CultureInfo.InvariantCulture,
-                "The text ""{0}"" does not fit its box at {1:0.#} pt; {2}.", text, TextLayoutCheck.SmallestSize(element, element.AutoFitMode), advice)))
+                "The text ""{0}"" does not fit its box at {1:0.#} pt; {2}.", text, sizePt, advice)))
         End If
-        If Not element.RightToLeft AndAlso TextLayoutCheck.StartsArabic(text) Then
+        If Not element.RightToLeft AndAlso StartsArabic(text) Then
             issues.Add(PreflightIssue.Create(PreflightIssueSeverity.Info, "Text", element, "Arabic text is laid out left to right; turn on Right to left."))
         End If
         Return issues
+    End Function
+
+    ''' <summary>
+    ''' Whether the text fits its box as BitmapLabelRenderer draws it, and the point size it is
+    ''' drawn at. At 90 and 270 degrees the box is turned.
+    ''' </summary>
+    Private Shared Function Fits(element As TextElement, text As String, dpi As Integer, ByRef sizePt As Single) As Boolean
+        Dim box As Size = BitmapLabelRenderer.ContentSize(element, dpi)
+        sizePt = Math.Max(1.0F, element.FontSizePt)
+        If box.Width <= 0 OrElse box.Height <= 0 Then Return False
+        Using bitmap As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bitmap), format As StringFormat = BitmapLabelRenderer.CreateTextFormat(element, element.AutoFitMode)
+            g.PageUnit = GraphicsUnit.Pixel
+            g.TextRenderingHint = TextRenderingHint.AntiAliasGridFit
+            Dim result As Boolean
+            sizePt = BitmapLabelRenderer.FitFontSize(g, text, element, element.AutoFitMode, format, box, dpi, result)
+            Return result
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' True when the first letter is Arabic script, as in an Arabic product name or currency.
+    ''' </summary>
+    Friend Shared Function StartsArabic(text As String) As Boolean
+        For Each c As Char In If(text, "")
+            If Char.IsLetter(c) Then
+                Return (c >= ChrW(&H600) AndAlso c <= ChrW(&H6FF)) OrElse (c >= ChrW(&H750) AndAlso c <= ChrW(&H77F)) OrElse
+                       (c >= ChrW(&HFB50) AndAlso c <= ChrW(&HFDFF)) OrElse (c >= ChrW(&HFE70) AndAlso c <= ChrW(&HFEFF))
+            End If
+        Next
+        Return False
     End Function
 
     ''' <summary>

@@ -12,10 +12,10 @@ Public NotInheritable Class SqlStandInFixture
     Public Const Password As String = "StandIn#Test1"
 
     Private ReadOnly _process As Process
+    Private ReadOnly _dataFolder As String
 
     ''' <summary>The server as clients name it: "127.0.0.1,&lt;port&gt;".</summary>
     Public ReadOnly Property Server As String
-    Public ReadOnly Property DataFolder As String
 
     ''' <summary>Data Source=127.0.0.1,&lt;port&gt;;User ID=sa;Password=... (the login's database is master).</summary>
     Public ReadOnly Property ConnectionString As String
@@ -32,11 +32,11 @@ Public NotInheritable Class SqlStandInFixture
         Dim baseDirectory = AppDomain.CurrentDomain.BaseDirectory
         Dim exe = Path.Combine(baseDirectory, "SqlServerStandIn.exe")
         If Not File.Exists(exe) Then Throw New FileNotFoundException("SqlServerStandIn.exe is not in the test output folder; reference stubs/SqlServerStandIn/SqlServerStandIn.vbproj from the test project.", exe)
-        DataFolder = Path.Combine(Path.GetTempPath(), "SqlStandIn_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(DataFolder)
+        _dataFolder = Path.Combine(Path.GetTempPath(), "SqlStandIn_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(_dataFolder)
         Dim start As New ProcessStartInfo With {
             .FileName = "mono",
-            .Arguments = """" & exe & """ 0 """ & DataFolder & """ " & UserId & " """ & Password & """ " & Process.GetCurrentProcess().Id,
+            .Arguments = """" & exe & """ 0 """ & _dataFolder & """ " & UserId & " """ & Password & """ " & Process.GetCurrentProcess().Id,
             .UseShellExecute = False,
             .RedirectStandardOutput = True,
             .RedirectStandardError = True,
@@ -61,7 +61,7 @@ Public NotInheritable Class SqlStandInFixture
         End Try
         _process.Dispose()
         Try
-            Directory.Delete(DataFolder, True)
+            Directory.Delete(_dataFolder, True)
         Catch ex As IOException
         End Try
     End Sub
