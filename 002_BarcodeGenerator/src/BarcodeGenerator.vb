@@ -161,6 +161,9 @@ Public NotInheritable Class BarcodeGenerator
                 Case Else
                     Return BarcodeErrorHandler.Fail(Of String)(resolvedOptions, BarcodeErrorCode.UnsupportedOutputFormat, "Unsupported file extension. Use .svg, .png, .bmp, or .pdf.", Nothing, extension, BarcodeErrorSeverity.Fatal)
             End Select
+        Catch ex As BarcodeException
+            ' Thrown by the error handler under ThrowOnError, already classified and reported.
+            Throw
         Catch ex As Exception
             ' Every exception reaching here is reported as FileWriteFailed, including invalid
             ' path text rejected by the Path calls.
@@ -224,7 +227,8 @@ Public NotInheritable Class BarcodeGenerator
             ' CheckDigitMismatch.
             Dim message As String = ex.Message.ToLowerInvariant()
             If message.Contains("check digit") Then Return BarcodeErrorCode.CheckDigitMismatch
-            If message.Contains("length") OrElse message.Contains("requires") Then Return BarcodeErrorCode.InvalidLength
+            If message.Contains("length") OrElse message.Contains("requires") OrElse message.Contains("too large") OrElse
+               message.Contains("longer than") OrElse message.Contains("exactly") Then Return BarcodeErrorCode.InvalidLength
             If message.Contains("character") OrElse message.Contains("encode") Then Return BarcodeErrorCode.InvalidCharacter
             Return BarcodeErrorCode.InvalidInput
         End If

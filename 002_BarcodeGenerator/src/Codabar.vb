@@ -293,6 +293,9 @@ Class UpcEEncoder
         ' Six digits are taken as number system 0. For 6 or 7 digits the check digit is always
         ' computed, whatever AutoCheckDigit says.
         If digits.Length = 6 Then digits = "0" & digits
+        If digits.Length <> 7 AndAlso digits.Length <> 8 Then Throw New ArgumentException("UPC-E requires 6 compressed digits, 7 digits with number system, or 8 digits including check digit.")
+        Dim ns As Integer = AscW(digits(0)) - 48
+        If ns < 0 OrElse ns > 1 Then Throw New ArgumentException("UPC-E number system must be 0 or 1.")
         If digits.Length = 7 Then
             Dim expanded As String = ExpandUpcE(digits)
             ' The check digit comes from the expanded 11-digit UPC-A form, not from the 7
@@ -300,9 +303,6 @@ Class UpcEEncoder
             Dim check As Integer = CheckDigits.EanUpcMod10WithoutCheckDigit(expanded)
             Return digits & check.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
-        If digits.Length <> 8 Then Throw New ArgumentException("UPC-E requires 6 compressed digits, 7 digits with number system, or 8 digits including check digit.")
-        Dim ns As Integer = AscW(digits(0)) - 48
-        If ns < 0 OrElse ns > 1 Then Throw New ArgumentException("UPC-E number system must be 0 or 1.")
         ' A given eighth digit is also validated against the expanded form.
         If options.ValidateInput AndAlso Not CheckDigits.IsValidEanUpc(ExpandUpcE(digits.Substring(0, 7)) & CStr(digits(7))) Then
             Throw New ArgumentException("UPC-E check digit is invalid.")

@@ -332,6 +332,8 @@ Friend NotInheritable Class RasterRenderer
         Dim visualStyle = ResolveVisualStyle(result, options)
         Dim textArea = HumanTextArea(result, options, visualStyle)
         If textArea <= 0 Then Return
+        ' Linear bars sit inside the style's effective margin (capped for CompactThermal), so the text band does too.
+        Dim margin = If(result.Kind = BarcodeContentKind.Linear1D, EffectiveMargin(options, visualStyle), options.Margin)
 
         ' GDI+ can only draw text onto a Bitmap, so the buffer is copied in, drawn on and
         ' copied back. Antialiased edges blend the text colour with whatever pixels lie
@@ -355,9 +357,9 @@ Friend NotInheritable Class RasterRenderer
                             ' The Math.Max keeps bottom text from rising above the top margin
                             ' on a short canvas.
                             Dim textY = If(options.TextPosition = TextPosition.Top,
-                                options.Margin,
-                                Math.Max(options.Margin, height - options.Margin - textArea))
-                            Dim rect = New RectangleF(options.Margin, textY, Math.Max(1, width - 2 * options.Margin), textArea)
+                                margin,
+                                Math.Max(margin, height - margin - textArea))
+                            Dim rect = New RectangleF(margin, textY, Math.Max(1, width - 2 * margin), textArea)
                             g.DrawString(result.HumanText, font, brush, rect, sf)
                         End Using
                     End Using

@@ -174,4 +174,47 @@ Public Class BarcodeGeneratorTests
         Assert.True(response.Success, response.ErrorInfo.Message)
         Assert.Equal(value, Decode(response.Value).Text)
     End Sub
+
+    ''' <summary>
+    ''' Issue 15: a UPC-E number system of 2, data too long for the symbol, and Save with
+    ''' ThrowOnError, which must report the encoding failure once with its own code.
+    ''' </summary>
+    <Fact>
+    Public Sub Slips_ErrorPathsGiveTheirCodes()
+        Dim upcE = BarcodeGenerator.GeneratePngBytes("2123456", BarcodeType.UpcE)
+        Assert.Equal(BarcodeErrorCode.InvalidInput, upcE.ErrorInfo.Code)
+        Assert.Contains("number system", upcE.ErrorInfo.Message)
+        For Each tooLong In {Tuple.Create(BarcodeType.QrCode, New String("A"c, 3000)), Tuple.Create(BarcodeType.Aztec, New String("A"c, 5000)),
+                             Tuple.Create(BarcodeType.DataMatrix, New String("A"c, 2000)), Tuple.Create(BarcodeType.Gs1_128, "(01)0950110153000"),
+                             Tuple.Create(BarcodeType.Gs1_128, "(10)" & New String("A"c, 21))}
+            Assert.Equal(BarcodeErrorCode.InvalidLength, BarcodeGenerator.Validate(tooLong.Item2, tooLong.Item1).ErrorInfo.Code)
+        Next
+
+        Dim folder = Path.Combine(Path.GetTempPath(), "bcg-tests-" & Guid.NewGuid().ToString("N"))
+        Dim reported As New List(Of BarcodeErrorCode)()
+        Try
+            Dim options As New BarcodeOptions With {.ThrowOnError = True, .OnError = Sub(e) reported.Add(e.Code)}
+            Dim thrown = Assert.Throws(Of BarcodeException)(Function() BarcodeGenerator.Save("6291041500214", BarcodeType.Ean13, Path.Combine(folder, "x.png"), options))
+            Assert.Equal(BarcodeErrorCode.CheckDigitMismatch, thrown.BarcodeError.Code)
+            Assert.Equal(BarcodeErrorCode.CheckDigitMismatch, Assert.Single(reported))
+        Finally
+            If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CompactThermal_TextSitsBelowTheBars()
+        Dim options As New BarcodeOptions With {.VisualStyle = BarcodeVisualStyle.CompactThermal}
+        Using stream As New MemoryStream(BarcodeGenerator.GeneratePngBytes("12345678", BarcodeType.Interleaved2Of5, options).Value), bitmap As New Bitmap(stream)
+            Dim dark As Func(Of Integer, Integer, Boolean) = Function(x, y) bitmap.GetPixel(x, y).GetBrightness() < 0.5F
+            ' A row near the top crosses only bars: its dark columns are the bars, its light ones the spaces.
+            Dim bars = Enumerable.Range(0, bitmap.Width).Where(Function(x) dark(x, bitmap.Height \ 4)).ToList()
+            Dim spaces = Enumerable.Range(0, bitmap.Width).Except(bars).ToList()
+            Dim rows = Enumerable.Range(0, bitmap.Height)
+            Dim barRows = rows.Where(Function(y) bars.All(Function(x) dark(x, y))).ToList()
+            Dim textRows = rows.Where(Function(y) spaces.Any(Function(x) dark(x, y))).ToList()
+            Assert.NotEmpty(textRows)
+            Assert.True(barRows.Max() < textRows.Min(), barRows.Max() & " / " & textRows.Min())
+        End Using
+    End Sub
 End Class

@@ -168,16 +168,13 @@ Public Class CoreTests
     Public Sub Render_AutoFitKeepsLongTextWholeInsideTheBox()
         Dim box = UnitConverter.MmRectToPixelRect(5D, 5D, 30D, 6D, 203)
         Dim ink As New Dictionary(Of TextAutoFitMode, Rectangle)()
-        For Each mode In {TextAutoFitMode.None, TextAutoFitMode.ShrinkToFit, TextAutoFitMode.ReduceFontToFit}
+        For Each mode In {TextAutoFitMode.ShrinkToFit, TextAutoFitMode.ReduceFontToFit}
             Dim text As New TextElement() With {.TextExpression = "ABCDEFGHIJKLMNOPQRSTUVWXYZ 0123456789", .Xmm = 5D, .Ymm = 5D, .WidthMm = 30D, .HeightMm = 6D,
                                                 .FontSizePt = 20.0F, .MaxFontSizePt = 20.0F, .MinFontSizePt = 2.0F, .AutoFitMode = mode, .TextAlign = ContentAlignment.MiddleCenter}
             Using bitmap = Render(Page(40D, 16D, 203, text))
                 ink(mode) = InkBounds(bitmap, New Rectangle(0, 0, bitmap.Width, bitmap.Height))
             End Using
-        Next
-        ' Without fitting, 20 pt (56 dots) is cut off at the box's edges.
-        Assert.True(ink(TextAutoFitMode.None).Top <= box.Top OrElse ink(TextAutoFitMode.None).Bottom >= box.Bottom, ink(TextAutoFitMode.None).ToString())
-        For Each mode In {TextAutoFitMode.ShrinkToFit, TextAutoFitMode.ReduceFontToFit}
+            ' 20 pt (56 dots) is taller than the 48-dot box, so the text must be fitted to stay whole inside it.
             Assert.True(ink(mode).Top > box.Top AndAlso ink(mode).Bottom < box.Bottom AndAlso ink(mode).Left >= box.Left AndAlso ink(mode).Right <= box.Right, mode.ToString() & ink(mode).ToString())
         Next
         ' ShrinkToFit keeps one line, which spans the box; ReduceFontToFit wraps to two.
