@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Runtime.InteropServices
 Imports System.Runtime.ExceptionServices
 Imports System.Threading
 Imports Xunit
@@ -13,25 +14,52 @@ Imports Xunit
 Friend NotInheritable Class WizardUi
     Private Shared ReadOnly marshal As Control = StartUiThread()
 
+    <DllImport("libX11.so.6")>
+    Private Shared Function XOpenDisplay(name As IntPtr) As IntPtr
+    End Function
+
     ''' <summary>
-    ''' The thread only touches locals: a Shared field would wait for this type's initializer.
+    ''' The thread only touches locals: a Shared field would wait for this type's initializer. A failure to
+    ''' start it fails every test with its message instead of leaving them waiting.
     ''' </summary>
     Private Shared Function StartUiThread() As Control
+        HoldDisplay()
         Dim ready As New ManualResetEvent(False)
         Dim target As Control = Nothing
+        Dim failure As Exception = Nothing
         Dim thread As New Thread(Sub()
-                                     target = New Control()
-                                     target.CreateControl()
-                                     Dim handle As IntPtr = target.Handle
+                                     Try
+                                         target = New Control()
+                                         target.CreateControl()
+                                         Dim handle As IntPtr = target.Handle
+                                     Catch ex As Exception
+                                         failure = ex
+                                     End Try
                                      ready.Set()
-                                     Application.Run()
+                                     If failure Is Nothing Then Application.Run()
                                  End Sub)
         thread.IsBackground = True
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start()
-        ready.WaitOne()
+        If Not ready.WaitOne(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("The UI thread did not create its first control within 2 minutes.")
+        If failure IsNot Nothing Then Throw New InvalidOperationException("The UI thread could not start: " & failure.Message, failure)
         Return target
     End Function
+
+    ''' <summary>
+    ''' The X server (Xvfb) resets when its last client disconnects, and drops a client that connects during the
+    ''' reset. GDI+ opens and closes a connection of its own just before Windows Forms opens the UI thread's, so
+    ''' with no other client the second one can be dropped, and Windows Forms cannot start in this process. A
+    ''' connection held open until the process ends keeps the server from resetting; it is retried a few times in
+    ''' case another process's disconnect has just reset the server.
+    ''' </summary>
+    Private Shared Sub HoldDisplay()
+        If Environment.OSVersion.Platform <> PlatformID.Unix Then Return
+        For attempt As Integer = 1 To 20
+            If XOpenDisplay(IntPtr.Zero) <> IntPtr.Zero Then Return
+            Thread.Sleep(250)
+        Next
+    End Sub
 
     ''' <summary>
     ''' Runs the step, then lets queued events (such as Shown) run; returns the texts of the message
