@@ -1,6 +1,6 @@
 Imports System.Reflection
-Imports System.Runtime.InteropServices
 Imports System.Runtime.ExceptionServices
+Imports System.Runtime.InteropServices
 Imports System.Threading
 Imports Xunit
 
