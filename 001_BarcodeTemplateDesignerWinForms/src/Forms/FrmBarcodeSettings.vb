@@ -174,8 +174,8 @@ Public Class FrmBarcodeSettings
         Me.AddExpressionMenuItem(menu, "Product Name", "{ProductName}")
         Me.AddExpressionMenuItem(menu, "Price", "{Price}")
         Me.AddExpressionMenuItem(menu, "Currency", "{Currency}")
-        ' A new menu is built on each click, so it is disposed once closed.
-        AddHandler menu.Closed, Sub(menuSender As Object, args As ToolStripDropDownClosedEventArgs) menu.Dispose()
+        ' A new menu is built on each click, so it is disposed once closed and any item click has run.
+        AddHandler menu.Closed, Sub(menuSender As Object, args As ToolStripDropDownClosedEventArgs) Me.BeginInvoke(New MethodInvoker(AddressOf menu.Dispose))
         menu.Show(Me._btnExpressionBrowse, New Point(0, Me._btnExpressionBrowse.Height))
     End Sub
 
