@@ -79,7 +79,11 @@ Public Class FrmDesignerTools
             dlg.Filter = "CSV files (*.csv)|*.csv|All files (*.*)|*.*"
             If dlg.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
             ' The loaded file replaces the editor text, including the built-in sample rows.
-            txtBatchCsv.Text = File.ReadAllText(dlg.FileName)
+            Try
+                txtBatchCsv.Text = File.ReadAllText(dlg.FileName)
+            Catch ex As Exception
+                MessageBox.Show(Me, ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End Using
     End Sub
 
@@ -88,7 +92,11 @@ Public Class FrmDesignerTools
             dlg.Filter = "CSV files (*.csv)|*.csv|All files (*.*)|*.*"
             dlg.FileName = "batch_print_sample.csv"
             If dlg.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
-            File.WriteAllText(dlg.FileName, txtBatchCsv.Text)
+            Try
+                File.WriteAllText(dlg.FileName, txtBatchCsv.Text)
+            Catch ex As Exception
+                MessageBox.Show(Me, ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End Using
     End Sub
 
