@@ -262,7 +262,12 @@ Public Class FrmPreflightReport
 
             ' The encoder writes a UTF-8 byte order mark, which helps readers detect the encoding
             ' of non-ASCII text such as Arabic.
-            File.WriteAllText(dlg.FileName, _report.ToCsv(), New UTF8Encoding(True))
+            Try
+                File.WriteAllText(dlg.FileName, _report.ToCsv(), New UTF8Encoding(True))
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                MessageBox.Show(Me, ex.Message, "Export failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End Try
             MessageBox.Show(Me, "Preflight report exported successfully.", Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Using
     End Sub
