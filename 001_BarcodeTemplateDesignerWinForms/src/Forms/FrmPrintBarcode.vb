@@ -187,14 +187,19 @@ Public Class FrmPrintBarcode
                 Return
             End If
 
-            Using bitmap = RenderSelectedPreview()
-                ' Only a ".bmp" extension gives BMP. Any other extension, including a name picked
-                ' under "All files", is written as PNG data.
-                Dim imageFormat = If(IO.Path.GetExtension(dlg.FileName).ToLowerInvariant() = ".bmp", Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Png)
-                bitmap.Save(dlg.FileName, imageFormat)
-            End Using
+            Try
+                Using bitmap = RenderSelectedPreview()
+                    ' Only a ".bmp" extension gives BMP. Any other extension, including a name picked
+                    ' under "All files", is written as PNG data.
+                    Dim imageFormat = If(IO.Path.GetExtension(dlg.FileName).ToLowerInvariant() = ".bmp", Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Png)
+                    bitmap.Save(dlg.FileName, imageFormat)
+                End Using
 
-            _lblStatus.Text = "Production print preview saved."
+                _lblStatus.Text = "Production print preview saved."
+            Catch ex As Exception
+                _lblStatus.Text = "Save error: " & ex.Message
+                MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End Using
     End Sub
 
