@@ -347,12 +347,18 @@ Public Class FrmScannerQa
                 Return
             End If
 
-            Using image As Bitmap = RenderQaPreview(sample.ToLabelData())
-                ' BMP only for a .bmp extension; any other name, including one chosen under All
-                ' files, receives PNG data.
-                Dim format As Imaging.ImageFormat = If(Path.GetExtension(dialog.FileName).ToLowerInvariant() = ".bmp", Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Png)
-                image.Save(dialog.FileName, format)
-            End Using
+            Try
+                Using image As Bitmap = RenderQaPreview(sample.ToLabelData())
+                    ' BMP only for a .bmp extension; any other name, including one chosen under All
+                    ' files, receives PNG data.
+                    Dim format As Imaging.ImageFormat = If(Path.GetExtension(dialog.FileName).ToLowerInvariant() = ".bmp", Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Png)
+                    image.Save(dialog.FileName, format)
+                End Using
+            Catch ex As Exception
+                _lblSummary.Text = "Save failed: " & ex.Message
+                MessageBox.Show(Me, ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End Try
         End Using
         _lblSummary.Text = "Preview image saved."
     End Sub
@@ -380,9 +386,9 @@ Public Class FrmScannerQa
         row.Cells(colRecordedAt.Name).Value = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
         row.Cells(colNotes.Name).Value = _txtNotes.Text.Trim()
         ApplyResultColor(row, resultText)
-        AppendHistory(row)
         UpdateSummary()
         _lblSummary.Text = "Scanner QA result recorded."
+        AppendHistory(row)
     End Sub
 
     Private Sub ExportResultsCsv()
@@ -395,8 +401,13 @@ Public Class FrmScannerQa
             End If
             ' UTF8Encoding(True) writes a byte order mark, so readers that check for it detect
             ' UTF-8 when the template names are not ASCII.
-            File.WriteAllText(dialog.FileName, BuildCsvForGrid(), New UTF8Encoding(True))
-            _lblSummary.Text = "Scanner QA CSV exported."
+            Try
+                File.WriteAllText(dialog.FileName, BuildCsvForGrid(), New UTF8Encoding(True))
+                _lblSummary.Text = "Scanner QA CSV exported."
+            Catch ex As Exception
+                _lblSummary.Text = "Export failed: " & ex.Message
+                MessageBox.Show(Me, ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End Using
     End Sub
 
