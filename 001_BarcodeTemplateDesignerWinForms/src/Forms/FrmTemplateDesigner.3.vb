@@ -143,6 +143,7 @@ Partial Public Class FrmTemplateDesigner
         AddVariableMenuItem(menu, "Production Date", "{ProDate:dd/MM/yyyy}")
         AddVariableMenuItem(menu, "Expiry Date", "{ExpDate:dd/MM/yyyy}")
         AddHandler menu.Closed, Sub(sender As Object, e As ToolStripDropDownClosedEventArgs)
+                                    BeginInvoke(New Action(Sub() menu.Dispose()))
                                 End Sub
         menu.Show(target, New Point(0, target.Height))
     End Sub
