@@ -540,8 +540,8 @@ Partial Public Class FrmTemplateDesigner
         Try
             _txtSampleBarcode.Text = If(data.Barcode, "")
             _txtSampleProduct.Text = If(String.IsNullOrWhiteSpace(data.ProductName), If(data.ProductNameAr, ""), data.ProductName)
-            ' The price is written with three decimals in the invariant culture.
-            _txtSamplePrice.Text = data.Price.ToString("0.000", CultureInfo.InvariantCulture)
+            ' The price is written with three decimals in the current culture.
+            _txtSamplePrice.Text = data.Price.ToString("0.000", CultureInfo.CurrentCulture)
             _txtSampleCurrency.Text = If(String.IsNullOrWhiteSpace(data.Currency), "BD", data.Currency)
         Finally
             _updatingSampleControls = False
