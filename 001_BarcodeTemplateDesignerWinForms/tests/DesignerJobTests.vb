@@ -279,6 +279,11 @@ Public Class DesignerJobTests
                 Click(d._btnDelete)
                 Assert.Equal({"Product Name"}, Tpl(d).Elements.Select(Function(e) e.Name).ToArray())
                 Assert.Equal("Template selected", d._lblSelection.Text)
+                ' Delete typed in a text box edits the text, not the canvas.
+                SelectOnly(d, "Product Name")
+                Assert.True(d._txtQuickName.Focus())
+                Invoke(d, "ProcessCmdKey", New Message(), Keys.Delete)
+                Assert.Single(Tpl(d).Elements)
             End Sub)
     End Sub
 

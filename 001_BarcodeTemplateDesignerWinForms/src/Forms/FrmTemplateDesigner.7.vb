@@ -226,6 +226,8 @@ Partial Public Class FrmTemplateDesigner
                 Return True
 
             Case Keys.Delete
+                Dim focused = FindFocusedControl(Me)
+                If TypeOf focused Is TextBoxBase OrElse TypeOf focused Is ComboBox Then Return MyBase.ProcessCmdKey(msg, keyData)
                 DeleteSelectedElements()
                 Return True
 
