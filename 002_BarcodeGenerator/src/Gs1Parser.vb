@@ -105,10 +105,10 @@ Friend NotInheritable Class Gs1Parser
             End If
 
             result.Add(New Gs1Element(ai & data, False))
-            ' A separator follows variable-length data only when another group comes after it.
+            ' A separator follows variable-length or unknown-AI data only when another group comes after it.
             ' Example: "(01)12345678901231(10)AB(21)X" yields "0112345678901231", "10AB",
             ' FNC1, "21X".
-            If spec IsNot Nothing AndAlso spec.Variable AndAlso dataEnd < input.Length Then
+            If (spec Is Nothing OrElse spec.Variable) AndAlso dataEnd < input.Length Then
                 result.Add(New Gs1Element(String.Empty, True))
             End If
 

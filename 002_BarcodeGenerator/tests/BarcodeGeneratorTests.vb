@@ -41,6 +41,7 @@ Public Class BarcodeGeneratorTests
     <InlineData(BarcodeType.Code128, "ab" & vbTab & "Cd12345678", "ab" & vbTab & "Cd12345678")>
     <InlineData(BarcodeType.Code128, "00123456", "00123456")>
     <InlineData(BarcodeType.Gs1_128, "(10)AB(21)X", "]C110AB" & ChrW(29) & "21X")>
+    <InlineData(BarcodeType.Gs1_128, "(91)AB(21)X", "]C191AB" & ChrW(29) & "21X")>
     <InlineData(BarcodeType.Pdf417, "PDF417 Label; Lot #42 <ok>", "PDF417 Label; Lot #42 <ok>")>
     Public Sub GeneratePngBytes_DecodesToInput(barcodeType As BarcodeType, value As String, expected As String)
         Dim response = BarcodeGenerator.GeneratePngBytes(value, barcodeType)
