@@ -210,11 +210,15 @@ Friend NotInheritable Class RasterRenderer
             If Not result.LinearModules(i) Then Continue For
 
             Dim barHeight = layout.DrawHeight
-            ' The extra height is added below DrawTop + DrawHeight, so guard bars reach past
-            ' the other bars.
-            If IsRetailGuardModule(result.Type, i, layout.Count) Then barHeight += textGuardHeight
+            Dim barTop = layout.DrawTop
+            ' The extra height is added on the text's side, below DrawTop + DrawHeight or above
+            ' DrawTop, so guard bars reach past the other bars into the text band.
+            If IsRetailGuardModule(result.Type, i, layout.Count) Then
+                barHeight += textGuardHeight
+                If options.TextPosition = TextPosition.Top Then barTop -= textGuardHeight
+            End If
 
-            FillRect(pixels, width, height, layout.Left + i * layout.ModuleWidth, layout.DrawTop, layout.ModuleWidth, barHeight, color)
+            FillRect(pixels, width, height, layout.Left + i * layout.ModuleWidth, barTop, layout.ModuleWidth, barHeight, color)
         Next
 
         If options.ShowText AndAlso options.TextPosition <> TextPosition.None AndAlso

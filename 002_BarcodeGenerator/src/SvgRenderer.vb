@@ -95,10 +95,14 @@ Friend NotInheritable Class SvgRenderer
             For i As Integer = 0 To count - 1
                 If result.LinearModules(i) Then
                     Dim barHeight As Integer = drawHeight
+                    Dim barTop As Integer = drawTop
                     If IsRetailGuardModule(result.Type, i, count) Then
                         barHeight = barHeight + guardExtension
+                        If options.TextPosition = TextPosition.Top Then
+                            barTop = drawTop - guardExtension
+                        End If
                     End If
-                    AppendRect(sb, startX + i * moduleWidth, drawTop, moduleWidth, barHeight, options.ForeColor)
+                    AppendRect(sb, startX + i * moduleWidth, barTop, moduleWidth, barHeight, options.ForeColor)
                 End If
             Next
             If options.ShowText AndAlso options.TextPosition <> TextPosition.None AndAlso Not String.IsNullOrEmpty(result.HumanText) Then

@@ -1,6 +1,7 @@
 Imports System.Drawing
 Imports System.IO
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports BarcodeGenerator
 Imports Xunit
 Imports ZXing
@@ -216,6 +217,21 @@ Public Class BarcodeGeneratorTests
             Dim textRows = rows.Where(Function(y) spaces.Any(Function(x) dark(x, y))).ToList()
             Assert.NotEmpty(textRows)
             Assert.True(barRows.Max() < textRows.Min(), barRows.Max() & " / " & textRows.Min())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Retail_TextOnTop_GuardBarsEndWithTheOtherBars()
+        Dim options As New BarcodeOptions With {.TextPosition = TextPosition.Top}
+        Dim svg = BarcodeGenerator.GenerateSvg("590123412345", BarcodeType.Ean13, options).Value
+        Dim svgBottoms = Regex.Matches(svg, "<rect x=""\d+"" y=""(\d+)"" width=""\d+"" height=""(\d+)""").Cast(Of Match)().
+            Select(Function(m) CInt(m.Groups(1).Value) + CInt(m.Groups(2).Value))
+        Assert.Single(svgBottoms.Distinct())
+        Using stream As New MemoryStream(BarcodeGenerator.GeneratePngBytes("590123412345", BarcodeType.Ean13, options).Value), bitmap As New Bitmap(stream)
+            Dim dark As Func(Of Integer, Integer, Boolean) = Function(x, y) bitmap.GetPixel(x, y).GetBrightness() < 0.5F
+            Dim pngBottoms = Enumerable.Range(0, bitmap.Width).Where(Function(x) dark(x, bitmap.Height \ 2)).
+                Select(Function(x) Enumerable.Range(0, bitmap.Height).Last(Function(y) dark(x, y)))
+            Assert.Single(pngBottoms.Distinct())
         End Using
     End Sub
 End Class
