@@ -31,12 +31,14 @@ Public Class FrmServiceProgress
 
     Private Sub RunWork(ByVal token As CancellationToken)
         Dim progress As Integer = 0
+        Dim result As DialogResult = DialogResult.OK
         Try
 
             For Each row As String() In ServiceInstallerHelper.ServiceList
                 ' Cancellation is checked only between services, so an install already running
                 ' always finishes first.
                 If token.IsCancellationRequested Then
+                    result = DialogResult.Cancel
                     Exit For
                 End If
                 ' Each row holds the executable name relative to _filePath, then the service name,
@@ -61,16 +63,20 @@ Public Class FrmServiceProgress
                 UpdateProgress(progress)
                 If Not response Then
                     Dim installError = ServiceInstallerHelper.LastError
+                    Dim failMessage As String
                     If String.IsNullOrWhiteSpace(installError) Then
-                        UpdateStatus(String.Format("Failed: {0}", displayname))
+                        failMessage = String.Format("Failed: {0}", displayname)
                     Else
-                        UpdateStatus(String.Format("Failed: {0}. {1}", displayname, installError))
+                        failMessage = String.Format("Failed: {0}. {1}", displayname, installError)
                     End If
+                    UpdateStatus(failMessage)
+                    MsgBox(failMessage, vbCritical, "FrmServiceProgress.RunWork")
+                    result = DialogResult.Abort
                     Exit For
                 End If
             Next
             Me.BeginInvoke(Sub()
-                               DialogResult = DialogResult.OK
+                               DialogResult = result
                                Me.Close()
                            End Sub)
         Catch ex As Exception
