@@ -408,7 +408,10 @@ Public Class frm_apply_wizard
                 End Using
             End Using
         Catch ex As Exception
-            BufferErrorLog("Database cleanup after cancellation failed: " + ex.Message)
+            Dim cleanupMessage = "Database cleanup after cancellation failed: " + ex.Message
+            AppendLog(cleanupMessage)
+            BufferErrorLog(cleanupMessage)
+            FlushLogToFile()
         End Try
     End Sub
 
