@@ -9,8 +9,8 @@ Public Class frm_company_configuration
 
         MyDataset.Tables(0).Rows.Add(New Object() {"BD", "Bahraini Dinar", 3})
         MyDataset.Tables(0).Rows.Add(New Object() {"AED", "UAE Dirham", 2})
-        MyDataset.Tables(0).Rows.Add(New Object() {"KD", "Kuwaiti Dinar", 2})
-        MyDataset.Tables(0).Rows.Add(New Object() {"OMR", "Omani Rial", 2})
+        MyDataset.Tables(0).Rows.Add(New Object() {"KD", "Kuwaiti Dinar", 3})
+        MyDataset.Tables(0).Rows.Add(New Object() {"OMR", "Omani Rial", 3})
         MyDataset.Tables(0).Rows.Add(New Object() {"QR", "Qatari Riyal", 2})
         MyDataset.Tables(0).Rows.Add(New Object() {"SR", "Saudi Riyal", 2})
         MyDataset.Tables(0).Rows.Add(New Object() {"US$", "US Dollar", 2})
