@@ -40,8 +40,13 @@ Public Class frm_create_files
     End Sub
 
     Private Sub btn_next_Click(sender As Object, e As EventArgs) Handles btn_next.Click
-
-        CreateFiles()
+        If Not btn_next.Enabled Then Return
+        btn_next.Enabled = False
+        Try
+            CreateFiles()
+        Finally
+            btn_next.Enabled = True
+        End Try
 
 
     End Sub
