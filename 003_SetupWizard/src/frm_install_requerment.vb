@@ -169,8 +169,8 @@ Public Class frm_install_requerment
                 Dim logDir As String = "C:\Program Files\Microsoft SQL Server\120\Setup Bootstrap\Log"
 
                 ' The newest log folder by creation time is taken to be the one from this run.
-                Dim latestFolder As String = Directory.GetDirectories(logDir).OrderByDescending(Function(d) Directory.GetCreationTime(d)).FirstOrDefault()
-                Dim summaryFile As String = Path.Combine(latestFolder, "Summary.txt")
+                Dim latestFolder As String = If(Directory.Exists(logDir), Directory.GetDirectories(logDir).OrderByDescending(Function(d) Directory.GetCreationTime(d)).FirstOrDefault(), Nothing)
+                Dim summaryFile As String = If(latestFolder Is Nothing, "", Path.Combine(latestFolder, "Summary.txt"))
 
                 If File.Exists(summaryFile) Then
                     Process.Start("notepad.exe", summaryFile)
@@ -204,7 +204,7 @@ Public Class frm_install_requerment
             End While
 
             ' Set in Registry
-            Dim registryPath = $"SOFTWARE\Microsoft\Microsoft SQL Server\MSSQL.{instanceName}.MSSQLSERVER\SuperSocketNetLib\Tcp\IPAll"
+            Dim registryPath = $"SOFTWARE\Microsoft\Microsoft SQL Server\MSSQL12.{instanceName}\MSSQLServer\SuperSocketNetLib\Tcp\IPAll"
             Using key = Registry.LocalMachine.OpenSubKey(registryPath, True)
                 If key IsNot Nothing Then
                     key.SetValue("TcpPort", port.ToString(), RegistryValueKind.String)
@@ -267,9 +267,10 @@ Public Class frm_install_requerment
             If counter > max Then counter = max
             reportProgress.Invoke(counter)
             If process.HasExited Then
-                process.Close()
+                Exit Do
             End If
         Loop
+        process.Close()
     End Sub
 
     ''' <summary>
