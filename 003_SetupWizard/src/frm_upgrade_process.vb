@@ -86,7 +86,12 @@ chooseFile:
                 str = "Data Source=" + sv + ";AttachDbFilename=" + file + ";Integrated Security=True;Connect Timeout=30;User Instance=True"
 
             Else
-                str = "Data Source=" + cmbServer.Text + ";Initial Catalog=" + ComboBox2.Text + ";Password=" + txt_password.Text + ";User Id=" + txt_user_id.Text + ";"
+                Dim csb As New SqlConnectionStringBuilder()
+                csb.DataSource = cmbServer.Text
+                csb.InitialCatalog = ComboBox2.Text
+                csb.Password = txt_password.Text
+                csb.UserID = txt_user_id.Text
+                str = csb.ConnectionString
             End If
             Return str
 
@@ -130,6 +135,9 @@ chooseFile:
     Public Function connect() As SqlConnection
         Try
 
+            If current_connection.State <> ConnectionState.Closed Then
+                current_connection.Close()
+            End If
             current_connection.ConnectionString = GetCOnnectString()
 
             If String.IsNullOrWhiteSpace(current_connection.ConnectionString) Then
