@@ -342,6 +342,11 @@ Public Class frm_upgrade_wizard
             Me.Close()
             Return
         End If
+        ' While the run is still in progress it stops at its next cancellation check and leaves
+        ' the form open with Close on the Next button.
+        If executionStarted AndAlso Not executionCompleted Then
+            Return
+        End If
         cancel_setup(Nothing)
         code.frmupgrade.Show()
     End Sub
