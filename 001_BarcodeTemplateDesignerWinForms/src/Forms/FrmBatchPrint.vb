@@ -449,16 +449,22 @@ Public Class FrmBatchPrint
 
             ' The label is rendered again rather than read from the preview box, so it follows the
             ' current printer and mode.
-            Using bitmap = RenderRowPreview(row)
-                Dim imageFormat As System.Drawing.Imaging.ImageFormat
-                ' Only a ".bmp" extension selects BMP. Every other extension gets PNG data.
-                If Path.GetExtension(dialog.FileName).ToLowerInvariant() = ".bmp" Then
-                    imageFormat = System.Drawing.Imaging.ImageFormat.Bmp
-                Else
-                    imageFormat = System.Drawing.Imaging.ImageFormat.Png
-                End If
-                bitmap.Save(dialog.FileName, imageFormat)
-            End Using
+            Try
+                Using bitmap = RenderRowPreview(row)
+                    Dim imageFormat As System.Drawing.Imaging.ImageFormat
+                    ' Only a ".bmp" extension selects BMP. Every other extension gets PNG data.
+                    If Path.GetExtension(dialog.FileName).ToLowerInvariant() = ".bmp" Then
+                        imageFormat = System.Drawing.Imaging.ImageFormat.Bmp
+                    Else
+                        imageFormat = System.Drawing.Imaging.ImageFormat.Png
+                    End If
+                    bitmap.Save(dialog.FileName, imageFormat)
+                End Using
+            Catch ex As Exception
+                _lblStatus.Text = "Save error: " & ex.Message
+                MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End Try
         End Using
 
         _lblStatus.Text = "Preview image saved."
@@ -573,7 +579,14 @@ Public Class FrmBatchPrint
 
             ' Lines are split before CSV parsing, so a quoted field containing a line break ends
             ' up as two rows.
-            Dim lines = File.ReadAllLines(dialog.FileName, Encoding.UTF8)
+            Dim lines As String()
+            Try
+                lines = File.ReadAllLines(dialog.FileName, Encoding.UTF8)
+            Catch ex As Exception
+                _lblStatus.Text = "Load error: " & ex.Message
+                MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End Try
             ' An empty file leaves the current grid untouched.
             If lines.Length = 0 Then
                 Return
@@ -778,7 +791,13 @@ Public Class FrmBatchPrint
 
             ' Encoding.UTF8 writes a byte order mark. Arabic names survive, and LoadCsv reads the
             ' file back as UTF-8.
-            File.WriteAllText(dialog.FileName, sb.ToString(), Encoding.UTF8)
+            Try
+                File.WriteAllText(dialog.FileName, sb.ToString(), Encoding.UTF8)
+            Catch ex As Exception
+                _lblStatus.Text = "Save error: " & ex.Message
+                MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End Try
         End Using
 
         _lblStatus.Text = "CSV saved."
