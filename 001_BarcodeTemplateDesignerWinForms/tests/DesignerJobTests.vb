@@ -4,13 +4,13 @@ Imports BarcodeTemplate.Core.Serialization
 Imports BarcodeTemplate.Designer.WinForms.Forms
 
 ''' <summary>
-''' The main window's jobs (001-designer-jobs.md J01-J39, J51), through its toolbar, editors and
+''' The main window's jobs, through its toolbar, editors and
 ''' dialogs as Program.Main builds it.
 ''' </summary>
 Public Class DesignerJobTests
 
     <Fact>
-    Public Sub J01_NewAsksAboutUnsavedChangesThenLoadsTheRetailSample()
+    Public Sub NewAsksAboutUnsavedChangesThenLoadsTheRetailSample()
         Sta(Sub()
                 Dim d = Designer()
                 Click(d.btnAddText)
@@ -27,7 +27,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J02_OpenXmlLoadsTheTemplateAndRenamesDuplicateLayers()
+    Public Sub OpenXmlLoadsTheTemplateAndRenamesDuplicateLayers()
         Sta(Sub()
                 Dim template As New LabelTemplate() With {.TemplateCode = "SHELF"}
                 template.Elements.Add(New TextElement() With {.Name = "Logo", .WidthMm = 5, .HeightMm = 5})
@@ -48,7 +48,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J03_SaveAsWritesTheFileAndSaveAgainBacksUpTheOldOne()
+    Public Sub SaveAsWritesTheFileAndSaveAgainBacksUpTheOldOne()
         Sta(Sub()
                 Dim d = Designer()
                 Click(d.btnAddLine)
@@ -67,7 +67,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J07_ClosingWritesAnAutoRecoverySnapshot()
+    Public Sub ClosingWritesAnAutoRecoverySnapshot()
         Sta(Sub()
                 Dim d = Designer()
                 d.Close()
@@ -76,7 +76,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J08_RecoveryRestoresASnapshotAsUnsavedWork()
+    Public Sub RecoveryRestoresASnapshotAsUnsavedWork()
         Sta(Sub()
                 Dim d = Designer()
                 Tpl(d).TemplateCode = "OLD"
@@ -94,7 +94,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J09_CancellingTheCloseQuestionKeepsTheWindow()
+    Public Sub CancellingTheCloseQuestionKeepsTheWindow()
         Sta(Sub()
                 Dim d = Designer()
                 Click(d.btnAddText)
@@ -106,7 +106,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J10_TemplateSettingsResizeThePageAndClampElements()
+    Public Sub TemplateSettingsResizeThePageAndClampElements()
         Sta(Sub()
                 Dim d = Designer()
                 OnModal(Dialog(Of FrmTemplateSettings)(Sub(f)
@@ -131,7 +131,7 @@ Public Class DesignerJobTests
     <InlineData("btnAddRect", "Rectangle", 1, 1, 20, 10)>
     <InlineData("_btnToolBorder", "Border", 0.5, 0.5, 49, 29)>
     <InlineData("btnAddLine", "Line", 2, 2, 25, 0)>
-    Public Sub J11_J19_EachToolAddsItsElementSelectedAndUndoable(button As String, name As String, x As Decimal, y As Decimal, w As Decimal, h As Decimal)
+    Public Sub EachToolAddsItsElementSelectedAndUndoable(button As String, name As String, x As Decimal, y As Decimal, w As Decimal, h As Decimal)
         Sta(Sub()
                 Dim d = Designer()
                 Click(Member(d, button))
@@ -145,7 +145,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J16_ImageIsEmbeddedFromTheChosenFile()
+    Public Sub ImageIsEmbeddedFromTheChosenFile()
         Sta(Sub()
                 Directory.CreateDirectory(Home)
                 Dim file = Path.Combine(Home, "logo.png")
@@ -161,7 +161,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J20_CtrlASelectsVisibleElementsOnly()
+    Public Sub CtrlASelectsVisibleElementsOnly()
         Sta(Sub()
                 Dim d = Designer()
                 Named(d, "Price").Visible = False
@@ -174,7 +174,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J21_ArrowKeysNudgeByGridCtrlAndShiftSteps()
+    Public Sub ArrowKeysNudgeByGridCtrlAndShiftSteps()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Barcode")
@@ -189,7 +189,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J22_J23_QuickEditorsAndBindToChangeTheSelectedElement()
+    Public Sub QuickEditorsAndBindToChangeTheSelectedElement()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Price")
@@ -205,7 +205,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J24_PropertyGridEditIsOneUndoStepAndClamped()
+    Public Sub PropertyGridEditIsOneUndoStepAndClamped()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Barcode")
@@ -220,7 +220,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J25_BarcodeSettingsDialogChangesTheSymbology()
+    Public Sub BarcodeSettingsDialogChangesTheSymbology()
         Sta(Sub()
                 Dim d = Designer()
                 ' Picked from the Layers tab, the barcode keeps its font editors in the Quick tab.
@@ -241,7 +241,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J26_PresetAppliesToTheMatchingElementKindOnly()
+    Public Sub PresetAppliesToTheMatchingElementKindOnly()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Price")
@@ -257,7 +257,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J27_J28_CopyPasteAndDuplicateOffsetAndRename()
+    Public Sub CopyPasteAndDuplicateOffsetAndRename()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Barcode")
@@ -272,7 +272,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J29_DeleteRemovesTheSelection()
+    Public Sub DeleteRemovesTheSelection()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Barcode", "Price")
@@ -288,7 +288,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J30_StackingOrderMovesOneStepOrToTheEdge()
+    Public Sub StackingOrderMovesOneStepOrToTheEdge()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Price")
@@ -301,7 +301,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J31_RenameLayerMakesTheNameUnique()
+    Public Sub RenameLayerMakesTheNameUnique()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Price")
@@ -312,7 +312,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J32_J33_LockAndHideToggleTheWholeSelection()
+    Public Sub LockAndHideToggleTheWholeSelection()
         Sta(Sub()
                 Dim d = Designer()
                 SelectOnly(d, "Barcode", "Price")
@@ -327,7 +327,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J34_J35_AlignAndDistribute()
+    Public Sub AlignAndDistribute()
         Sta(Sub()
                 Dim d = Designer()
                 Dim items = Tpl(d).Elements
@@ -344,7 +344,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J36_UndoToTheSavedStateClearsTheStarAndRedoReapplies()
+    Public Sub UndoToTheSavedStateClearsTheStarAndRedoReapplies()
         Sta(Sub()
                 Dim d = Designer()
                 Click(d.btnAddRect)
@@ -357,7 +357,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J37_ZoomGridAndSnapShowInTheStatusBar()
+    Public Sub ZoomGridAndSnapShowInTheStatusBar()
         Sta(Sub()
                 Dim d = Designer()
                 d._zoomCombo.SelectedItem = d._zoomCombo.Items.Cast(Of Object)().First(Function(i) i.ToString() = "150%")
@@ -369,7 +369,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J38_SampleDataAndPresetsFeedThePreview()
+    Public Sub SampleDataAndPresetsFeedThePreview()
         Sta(Sub()
                 Dim d = Designer()
                 d._txtSampleBarcode.Text = "987"
@@ -383,7 +383,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J39_ValidationListsBarcodeErrorsForTheSample()
+    Public Sub ValidationListsBarcodeErrorsForTheSample()
         Sta(Sub()
                 Dim d = Designer()
                 OnModal(Box("Template is valid.", DialogResult.OK))
@@ -397,7 +397,7 @@ Public Class DesignerJobTests
     End Sub
 
     <Fact>
-    Public Sub J51_UiThreadErrorsAreLoggedAndReported()
+    Public Sub UiThreadErrorsAreLoggedAndReported()
         Sta(Sub()
                 OnModal(Box("Details were written to the local designer log.", DialogResult.OK))
                 Dim program = GetType(FrmTemplateDesigner).Assembly.GetType("BarcodeTemplate.Designer.WinForms.Program")

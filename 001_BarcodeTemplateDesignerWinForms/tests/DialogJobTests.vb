@@ -4,7 +4,7 @@ Imports BarcodeTemplate.Core.Samples
 Imports BarcodeTemplate.Designer.WinForms.Forms
 
 ''' <summary>
-''' The QA, print and export dialogs the main window opens (J40-J50), and FrmDesignerTools as a
+''' The QA, print and export dialogs the main window opens, and FrmDesignerTools as a
 ''' caller would open it. Printing itself needs a printer queue; these tests take the paths that
 ''' do not, with no printer chosen.
 ''' </summary>
@@ -16,7 +16,7 @@ Public Class DialogJobTests
     End Function
 
     <Fact>
-    Public Sub J40_PreflightAutoFixChangesTheTemplateAndExportsCsv()
+    Public Sub PreflightAutoFixChangesTheTemplateAndExportsCsv()
         Sta(Sub()
                 Dim d = Designer()
                 Click(d.btnAddRect)
@@ -38,7 +38,7 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub J41_ScannerQaRecordsPassFailAndAppendsTheHistory()
+    Public Sub ScannerQaRecordsPassFailAndAppendsTheHistory()
         Sta(Sub()
                 Dim d = Designer()
                 OnModal(Dialog(Of FrmScannerQa)(Sub(f)
@@ -58,7 +58,7 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub J42_PrintWithoutAPrinterIsRefused()
+    Public Sub PrintWithoutAPrinterIsRefused()
         Sta(Sub()
                 Dim d = Designer()
                 OnModal(Dialog(Of FrmPrintBarcode)(Sub(f)
@@ -73,7 +73,7 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub J43_J44_PreviewPngAndZplCommandAreSaved()
+    Public Sub PreviewPngAndZplCommandAreSaved()
         Sta(Sub()
                 Dim d = Designer()
                 Dim png = Temp("label.png")
@@ -98,7 +98,7 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub J45_BatchCsvLoadValidatesRowsAndPrintNeedsAPrinter()
+    Public Sub BatchCsvLoadValidatesRowsAndPrintNeedsAPrinter()
         Sta(Sub()
                 Dim d = Designer()
                 Dim csv = Temp("rows.csv")
@@ -119,7 +119,7 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub J46_EditedRowShowsChangedUntilValidatedAgain()
+    Public Sub EditedRowShowsChangedUntilValidatedAgain()
         Sta(Sub()
                 Using f As New FrmBatchPrint(SampleTemplateFactory.CreateRetail50x30())
                     f.Show()
@@ -133,7 +133,7 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub J47_ExportCommandsWritesOneFilePerValidRow()
+    Public Sub ExportCommandsWritesOneFilePerValidRow()
         Sta(Sub()
                 Dim folder = Temp("commands")
                 Directory.CreateDirectory(folder)
@@ -150,7 +150,7 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub J48_CalibrationProfileIsSavedResetAndLoadedBack()
+    Public Sub CalibrationProfileIsSavedResetAndLoadedBack()
         Sta(Sub()
                 Dim d = Designer()
                 OnModal(Dialog(Of FrmPrinterCalibration)(Sub(f)
@@ -171,7 +171,7 @@ Public Class DialogJobTests
     End Sub
 
     <Fact>
-    Public Sub J49_J50_DiagnosticsDescribeTheTemplateAndNeedAPrinterToPrint()
+    Public Sub DiagnosticsDescribeTheTemplateAndNeedAPrinterToPrint()
         Sta(Sub()
                 Dim d = Designer()
                 OnModal(Dialog(Of FrmPrinterDiagnostics)(Sub(f)

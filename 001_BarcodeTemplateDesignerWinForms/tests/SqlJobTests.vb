@@ -9,7 +9,7 @@ Imports BarcodeTemplate.Designer.WinForms.Services
 Imports SolviLorConnections
 
 ''' <summary>
-''' The SQL jobs (J04-J06) and the repositories under them, against the SQL Server stand-in with
+''' The SQL jobs and the repositories under them, against the SQL Server stand-in with
 ''' the designer's tables from the setup wizard's baseline package (003_labels.sql) in a fresh database per test.
 ''' </summary>
 Public Class SqlJobTests
@@ -77,7 +77,7 @@ Public Class SqlJobTests
     End Sub
 
     <Fact>
-    Public Sub J04_HostedDesignerSavesToSqlAndAsksForAMissingCode()
+    Public Sub HostedDesignerSavesToSqlAndAsksForAMissingCode()
         Sta(Sub()
                 Dim template = SampleTemplateFactory.CreateRetail50x30()
                 template.TemplateCode = ""
@@ -94,7 +94,7 @@ Public Class SqlJobTests
     End Sub
 
     <Fact>
-    Public Sub J04_HostedStartWithoutConnectionStringIsRefused()
+    Public Sub HostedStartWithoutConnectionStringIsRefused()
         Sta(Sub()
                 Dim ex = Assert.Throws(Of ArgumentException)(Function() New FrmTemplateDesigner(" ", "C01", Nothing, PrinterMode.Thermal))
                 Assert.StartsWith("SQL connection string is required.", ex.Message)
@@ -102,7 +102,7 @@ Public Class SqlJobTests
     End Sub
 
     <Fact>
-    Public Sub J05_TemplateBrowserOpensThePickedTemplateAndSavesTheCurrentOne()
+    Public Sub TemplateBrowserOpensThePickedTemplateAndSavesTheCurrentOne()
         Repository().Save("C01", New LabelTemplate() With {.TemplateCode = "SHELF", .TemplateNameEn = "Shelf"}, PrinterMode.Epl)
         Sta(Sub()
                 DesignerSettings.Save(New DesignerSettings() With {.SqlConnectionString = ConnectionString, .CompanyCode = "C01"})
@@ -129,7 +129,7 @@ Public Class SqlJobTests
     End Sub
 
     <Fact>
-    Public Sub J05_WrongConnectionShowsTheServerError()
+    Public Sub WrongConnectionShowsTheServerError()
         Sta(Sub()
                 DesignerSettings.Save(New DesignerSettings() With {.SqlConnectionString = ConnectionString.Replace(SqlStandInFixture.Password, "wrong"), .CompanyCode = "C01"})
                 Dim list As New FrmTemplateList(Nothing)
@@ -140,7 +140,7 @@ Public Class SqlJobTests
     End Sub
 
     <Fact>
-    Public Sub J05_J06_ErpSavedConnectionFillsTheBrowserAndItemLookup()
+    Public Sub ErpSavedConnectionFillsTheBrowserAndItemLookup()
         Dim builder As New SqlConnectionStringBuilder(ConnectionString)
         Using New SavedConnectionsScope()
             Call New MyRegistryConnection().Add_New_Connection("DesignerTests", builder.DataSource, _database, builder.UserID, builder.Password, "", "", "", True)
@@ -156,7 +156,7 @@ Public Class SqlJobTests
     End Sub
 
     <Fact>
-    Public Sub J06_ItemLookupAppliesThePickedItemAsSampleData()
+    Public Sub ItemLookupAppliesThePickedItemAsSampleData()
         Sta(Sub()
                 DesignerSettings.Save(New DesignerSettings() With {.SqlConnectionString = ConnectionString, .CompanyCode = "C01"})
                 Dim d = Designer()

@@ -148,7 +148,7 @@ Public Class BarcodeGeneratorTests
     <InlineData(BarcodeType.Code128, "", UnicodeEncodingMode.Auto, BarcodeErrorCode.InvalidInput)>
     <InlineData(BarcodeType.Pdf417, "é", UnicodeEncodingMode.Reject, BarcodeErrorCode.InvalidCharacter)>
     <InlineData(BarcodeType.Pdf417, "", UnicodeEncodingMode.Auto, BarcodeErrorCode.InvalidInput)>
-    Public Sub NewEncoders_ErrorPathsGiveTheirCodes(barcodeType As BarcodeType, value As String, mode As UnicodeEncodingMode, expected As BarcodeErrorCode)
+    Public Sub Code39Code128Pdf417_ErrorPathsGiveTheirCodes(barcodeType As BarcodeType, value As String, mode As UnicodeEncodingMode, expected As BarcodeErrorCode)
         Dim response = BarcodeGenerator.Validate(value, barcodeType, New BarcodeOptions With {.UnicodeMode = mode})
         Assert.False(response.Success)
         Assert.Equal(expected, response.ErrorInfo.Code)
@@ -164,13 +164,13 @@ Public Class BarcodeGeneratorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 3: Codabar "+", a Data Matrix that needs 52x52 and a full-range Aztec symbol.
+    ''' Codabar "+", a Data Matrix that needs 52x52 and a full-range Aztec symbol.
     ''' </summary>
     <Theory>
     <InlineData(BarcodeType.Codabar, "12+34", 1)>
     <InlineData(BarcodeType.DataMatrix, "ABCDEFGHIJ", 19)>
     <InlineData(BarcodeType.Aztec, "AZTEC FULL 123 ", 10)>
-    Public Sub Slips_SymbolsDecode(barcodeType As BarcodeType, unit As String, repeat As Integer)
+    Public Sub CodabarPlusDataMatrix52AndFullAztec_Decode(barcodeType As BarcodeType, unit As String, repeat As Integer)
         Dim value = String.Concat(Enumerable.Repeat(unit, repeat))
         Dim response = BarcodeGenerator.GeneratePngBytes(value, barcodeType, Large())
         Assert.True(response.Success, response.ErrorInfo.Message)
@@ -178,11 +178,11 @@ Public Class BarcodeGeneratorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 15: a UPC-E number system of 2, data too long for the symbol, and Save with
+    ''' A UPC-E number system of 2, data too long for the symbol, and Save with
     ''' ThrowOnError, which must report the encoding failure once with its own code.
     ''' </summary>
     <Fact>
-    Public Sub Slips_ErrorPathsGiveTheirCodes()
+    Public Sub UpcETooLongDataAndSave_ErrorPathsGiveTheirCodes()
         Dim upcE = BarcodeGenerator.GeneratePngBytes("2123456", BarcodeType.UpcE)
         Assert.Equal(BarcodeErrorCode.InvalidInput, upcE.ErrorInfo.Code)
         Assert.Contains("number system", upcE.ErrorInfo.Message)
