@@ -319,8 +319,8 @@ Class UpcEEncoder
         ModuleBuilder.AppendPattern(modules, "101", "1"c)
         For i As Integer = 0 To 5
             Dim d As Integer = Digit(digits(i + 1))
-            Dim odd As Boolean = ((parityByte >> (5 - i)) And 1) <> 0
-            ModuleBuilder.AppendPattern(modules, If(odd, LeftEven(d), LeftOdd(d)), "1"c)
+            Dim useEven As Boolean = ((parityByte >> (5 - i)) And 1) <> 0
+            ModuleBuilder.AppendPattern(modules, If(useEven, LeftEven(d), LeftOdd(d)), "1"c)
         Next
         ' UPC-E has no centre guard; "010101" is its end guard. Width: 3 + 6×7 + 6 = 51 modules.
         ModuleBuilder.AppendPattern(modules, "010101", "1"c)

@@ -13,10 +13,10 @@ Friend Class DataMatrixEncoder
         If options Is Nothing Then options = New BarcodeOptions()
 
         ' Pre-process
-        Dim notes = New System.Collections.Generic.List(Of String)
+        Dim warnings = New System.Collections.Generic.List(Of String)
         ' The predicate admits characters 0-127. Any other handling is left to TextNormalizer,
-        ' which may append to notes; these are returned as Warnings.
-        Dim asciiValue = TextNormalizer.PrepareForLimitedAscii(value, Function(ch As Char) ch >= ChrW(0) AndAlso ch <= ChrW(127), options, "Data Matrix", notes)
+        ' which may append to warnings; these are returned as Warnings.
+        Dim asciiValue = TextNormalizer.PrepareForLimitedAscii(value, Function(ch As Char) ch >= ChrW(0) AndAlso ch <= ChrW(127), options, "Data Matrix", warnings)
         ' Input that normalizes to an empty string is rejected with the same message as
         ' Nothing.
         If String.IsNullOrEmpty(asciiValue) Then Throw New ArgumentException("Data Matrix value is required.", NameOf(value))
@@ -68,7 +68,7 @@ Friend Class DataMatrixEncoder
             .Matrix = matrix,
             .HumanText = value,
             .EncodedText = asciiValue,
-            .Warnings = notes
+            .Warnings = warnings
         }
     End Function
 

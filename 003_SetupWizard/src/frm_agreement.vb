@@ -1,5 +1,5 @@
 Public Class frm_agreement
-    Private Sub frm_welcome_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frm_agreement_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         code.HandleWizardFormClosing(e, Sub() btn_cancel_Click(sender, System.EventArgs.Empty), False)
     End Sub
 

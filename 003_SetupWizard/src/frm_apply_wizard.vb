@@ -13,7 +13,7 @@ Public Class frm_apply_wizard
     Private Sub frm_apply_wizard_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetupWizardBranding.Apply(Me)
     End Sub
-    Private Sub frm_welcome_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frm_apply_wizard_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' Any close other than Next marks the run as cancelled, because the install polls
         ' stop_install through CancellationRequested.
         If Me.DialogResult <> Windows.Forms.DialogResult.OK Then

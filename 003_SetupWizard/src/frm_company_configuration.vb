@@ -22,7 +22,7 @@ Public Class frm_company_configuration
 
     End Sub
 
-    Private Sub frm_welcome_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frm_company_configuration_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         HandleWizardFormClosing(e, Sub() btn_cancel_Click(sender, EventArgs.Empty), False)
     End Sub
 

@@ -6,7 +6,7 @@ Public Class frm_create_files
     Public Is_Upgrade As Boolean = False
     Public Application_Version As String
 
-    Private Sub frm_welcome_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frm_create_files_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         HandleWizardFormClosing(e, Sub() btn_cancel_Click(sender, EventArgs.Empty), False)
     End Sub
 

@@ -52,11 +52,11 @@ Public Class frm_install_requerment
     End Property
 
 
-    Function Available_Server_Name(vl As String) As Boolean
+    Function InstanceNameExists(instanceFullName As String) As Boolean
         Dim instance As New SQLServiceList
         ' Quotes are doubled because the name goes inside a DataTable.Select filter literal.
         ' Callers pass the full "machine\instance" form.
-        If instance.Instances().ToTable.Select("instancename='" & Replace(vl, "'", "''") & "'").Length > 0 Then
+        If instance.Instances().ToTable.Select("instancename='" & Replace(instanceFullName, "'", "''") & "'").Length > 0 Then
             Return True
         Else
             Return False
@@ -76,7 +76,7 @@ Public Class frm_install_requerment
 
             Dim instanceFullName As String = $"{My.Computer.Name}\{newInstanceName}"
 
-            If Not Available_Server_Name(instanceFullName) Then
+            If Not InstanceNameExists(instanceFullName) Then
                 Return newInstanceName ' Safe to use this name
             End If
 
@@ -110,7 +110,7 @@ Public Class frm_install_requerment
             extractProcess.WaitForExit()
 
             ' Step 2: If the instance name is already taken, pick a new one
-            If Available_Server_Name($"{My.Computer.Name}\{code.instance_name}") Then
+            If InstanceNameExists($"{My.Computer.Name}\{code.instance_name}") Then
                 code.instance_name = Get_New_Instance_Name("GrapesServer")
             End If
 

@@ -46,7 +46,7 @@ Public Class frm_server
         Return cmbServer.Items.Count
     End Function
 
-    Private Sub frm_welcome_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frm_server_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         code.HandleWizardFormClosing(e, Sub() btn_cancel_Click(sender, EventArgs.Empty), False)
     End Sub
     Private Sub load_Database()
@@ -154,22 +154,22 @@ Public Class frm_server
 
     Private Function BuildAttachedConnectionString() As String
         Dim serverPortion As String
-        Dim dbfin As Integer
-        Dim ODB As OpenFileDialog
+        Dim atIndex As Integer
+        Dim fileDialog As OpenFileDialog
         Dim db As String
-        dbfin = cmbServer.Text.IndexOf("@"c)
-        serverPortion = cmbServer.Text.Substring(0, dbfin)
-        db = cmbServer.Text.Substring(dbfin + 1)
+        atIndex = cmbServer.Text.IndexOf("@"c)
+        serverPortion = cmbServer.Text.Substring(0, atIndex)
+        db = cmbServer.Text.Substring(atIndex + 1)
         ' Keeps asking until an existing .mdf is chosen. Cancel returns Nothing, which
         ' Test_Connection treats as a failure.
         While Not IO.File.Exists(db)
-            ODB = New OpenFileDialog()
-            ODB.Filter = "MDF Files|*.mdf"
-            If ODB.ShowDialog <> Windows.Forms.DialogResult.OK Then
+            fileDialog = New OpenFileDialog()
+            fileDialog.Filter = "MDF Files|*.mdf"
+            If fileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then
                 MsgBox("database file does not exist")
                 Return Nothing
             End If
-            db = ODB.FileName
+            db = fileDialog.FileName
         End While
 
         Dim builder As New SqlClient.SqlConnectionStringBuilder With {
@@ -318,13 +318,13 @@ Public Class frm_server
                 If conn1 Is Nothing Then Return False
 
                 Dim db_name_chk As String = ComboBox2.Text.Trim()
-                Dim qu1 As String = _
+                Dim query As String = _
                     "SELECT name AS DatabaseName, name AS LogicalFileName" & _
                         " FROM [sys].[databases] WHERE name = @DatabaseName" & _
                         ";" & _
                         "SELECT DB_NAME(database_id) AS DatabaseName, name AS LogicalFileName, physical_name AS PhysicalFileName" & _
                         " FROM sys.master_files AS mf WHERE name = @DatabaseName OR DB_NAME(database_id) = @DatabaseName"
-                Using com As New SqlClient.SqlCommand(qu1, conn1)
+                Using com As New SqlClient.SqlCommand(query, conn1)
                     ' 128 matches the nvarchar(128) length of SQL Server object names.
                     com.Parameters.Add("@DatabaseName", SqlDbType.NVarChar, 128).Value = db_name_chk
                     Dim dataset As New DataSet()
@@ -440,9 +440,9 @@ Public Class frm_server
     End Sub
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
-        Dim ff As New frmloadservers
-        If ff.ShowDialog = Windows.Forms.DialogResult.OK Then
-            dst_servers = ff.dst_servers
+        Dim serverList As New frmloadservers
+        If serverList.ShowDialog = Windows.Forms.DialogResult.OK Then
+            dst_servers = serverList.dst_servers
             If mycon.IsNull(code.instance_name, "") <> "" Then
                 cmbServer.Text = code.instance_name
             End If

@@ -53,11 +53,11 @@ Public Class frm_upgrade
         End If
     End Sub
 
-    Private Sub frm_welcome_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frm_upgrade_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         HandleWizardFormClosing(e, Nothing, True)
     End Sub
 
-    Private Sub frm_welcome_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub frm_upgrade_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.Enter
                 ' KeyPreview on the form routes Enter and Escape here before the focused control

@@ -33,7 +33,7 @@ Public Class frm_upgrade_wizard
     ''' Any close without OK counts as a cancel. Setting stop_install lets a run still in progress
     ''' stop at its next cancellation check.
     ''' </summary>
-    Private Sub frm_welcome_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frm_upgrade_wizard_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If DialogResult <> DialogResult.OK Then
             stop_install = True
             Me.DialogResult = DialogResult.Cancel
@@ -384,7 +384,7 @@ Public Class frm_upgrade_wizard
         Query
     End Enum
 
-    Private Sub frm_apply_wizard_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
+    Private Sub frm_upgrade_wizard_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         ApplyFormIcon(Me)
         btn_next.Enabled = False
         btn_next.Text = "Execute"

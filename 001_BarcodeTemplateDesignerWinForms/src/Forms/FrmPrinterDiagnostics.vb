@@ -420,10 +420,10 @@ Public Class FrmPrinterDiagnostics
         Dim scaleX As Single = canvas.Width / pageWidth
         Dim scaleY As Single = canvas.Height / pageHeight
         ' A ScalePercent of 100 gives 1.0. At 98, a 394-wide canvas becomes 386.12.
-        Dim scalePercent As Single = Convert.ToSingle(profile.ScalePercent / 100D)
+        Dim scale As Single = Convert.ToSingle(profile.ScalePercent / 100D)
         Dim offsetX As Single = MmToHundredthsInchSingle(profile.XOffsetMm) * scaleX
         Dim offsetY As Single = MmToHundredthsInchSingle(profile.YOffsetMm) * scaleY
-        Return New RectangleF(canvas.X + offsetX, canvas.Y + offsetY, Math.Max(1F, canvas.Width * scalePercent), Math.Max(1F, canvas.Height * scalePercent))
+        Return New RectangleF(canvas.X + offsetX, canvas.Y + offsetY, Math.Max(1F, canvas.Width * scale), Math.Max(1F, canvas.Height * scale))
     End Function
 
     ''' <summary>

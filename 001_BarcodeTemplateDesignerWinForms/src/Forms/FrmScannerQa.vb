@@ -671,13 +671,13 @@ Public Class FrmScannerQa
             PrinterCalibrationProfileStore.LoadForPrinterSafe(printerName, SelectedPrinterMode()),
             printerName,
             SelectedPrinterMode())
-        Dim x As Integer = profile.EffectiveDpiX(_template.Page.Dpi)
-        Dim y As Integer = profile.EffectiveDpiY(_template.Page.Dpi)
+        Dim dpiX As Integer = profile.EffectiveDpiX(_template.Page.Dpi)
+        Dim dpiY As Integer = profile.EffectiveDpiY(_template.Page.Dpi)
         ' Equal axes give one number, such as "300"; unequal axes give "XxY", such as "203x406".
-        If x = y Then
-            Return x.ToString(CultureInfo.InvariantCulture)
+        If dpiX = dpiY Then
+            Return dpiX.ToString(CultureInfo.InvariantCulture)
         End If
-        Return x.ToString(CultureInfo.InvariantCulture) & "x" & y.ToString(CultureInfo.InvariantCulture)
+        Return dpiX.ToString(CultureInfo.InvariantCulture) & "x" & dpiY.ToString(CultureInfo.InvariantCulture)
     End Function
 
     Private Function BuildDefaultExportFileName() As String

@@ -205,16 +205,16 @@ Namespace Forms
                 Return baseName
             End If
 
-            Dim b As String =
+            Dim trimmedName As String =
                 If(String.IsNullOrWhiteSpace(baseName),
                    "Element",
                    baseName.Trim())
 
-            Dim candidate As String = b
+            Dim candidate As String = trimmedName
             Dim i As Integer = 2
 
             While ElementNameExists(candidate)
-                candidate = b & " " & i.ToString(Globalization.CultureInfo.InvariantCulture)
+                candidate = trimmedName & " " & i.ToString(Globalization.CultureInfo.InvariantCulture)
                 i += 1
             End While
 
@@ -233,16 +233,16 @@ Namespace Forms
                 Return baseName
             End If
 
-            Dim b As String =
+            Dim trimmedName As String =
                 If(String.IsNullOrWhiteSpace(baseName),
                    "Element",
                    baseName.Trim())
 
-            Dim candidate As String = b
+            Dim candidate As String = trimmedName
             Dim i As Integer = 2
 
             While ElementNameExists(candidate, currentElement)
-                candidate = b & " " & i.ToString(Globalization.CultureInfo.InvariantCulture)
+                candidate = trimmedName & " " & i.ToString(Globalization.CultureInfo.InvariantCulture)
                 i += 1
             End While
 
