@@ -38,8 +38,7 @@ Friend NotInheritable Class PngRenderer
                 raw = rawMs.ToArray()
             End Using
 
-            Dim zlib As Byte() = BuildZlibStoredBlocks(raw)
-            WriteChunk(ms, "IDAT", zlib)
+            WriteChunk(ms, "IDAT", BuildZlibStoredBlocks(raw))
 
             ' IEND
             WriteChunk(ms, "IEND", New Byte() {})
@@ -108,8 +107,7 @@ Friend NotInheritable Class PngRenderer
         If data.Length > 0 Then
             Buffer.BlockCopy(data, 0, crcInput, typeBytes.Length, data.Length)
         End If
-        Dim crc As UInt32 = Crc32.Compute(crcInput)
-        WriteUInt32BE(ms, crc)
+        WriteUInt32BE(ms, Crc32.Compute(crcInput))
     End Sub
 
     Private Shared Sub WriteUInt16LE(ByVal ms As Stream, ByVal value As UInt16)

@@ -622,8 +622,7 @@ Friend Class QrCodeEncoder
     End Function
 
     Private Shared Function GetEcBlocks(version As Integer, level As QrErrorCorrectionLevel) As EcBlocks
-        Dim index = levelIndex(level)
-        Return QrEcTable(version - 1)(index)
+        Return QrEcTable(version - 1)(levelIndex(level))
     End Function
 
     Private Shared Function levelIndex(level As QrErrorCorrectionLevel) As Integer

@@ -37,7 +37,7 @@ Public Class FrmBarcodeSettings
         Me._chkAutoCheckDigit.Checked = Me._element.AutoCheckDigit
         Me.SelectFontName(Me._element.FontName)
         Me.SetNumericValue(Me._nudFontSize, Math.Max(1F, Me._element.FontSize))
-        Me.SelectComboItem(Me._cmbRotation, CType(Me._element, LabelElement).Rotation)
+        Me.SelectComboItem(Me._cmbRotation, Me._element.Rotation)
     End Sub
 
     Private Sub PopulateAutoDetectModeCombo()
@@ -232,7 +232,7 @@ Public Class FrmBarcodeSettings
         Me._element.FontName = If(String.IsNullOrWhiteSpace(selectedFontName), "Arial", selectedFontName)
         Me._element.FontSize = Convert.ToSingle(Me._nudFontSize.Value)
         If Not Me._cmbRotation.SelectedItem Is Nothing Then
-            CType(Me._element, LabelElement).Rotation = CType(Me._cmbRotation.SelectedItem, ElementRotation)
+            Me._element.Rotation = CType(Me._cmbRotation.SelectedItem, ElementRotation)
         End If
 
         Return True

@@ -406,9 +406,8 @@ Public Class FrmBatchPrint
 
             ' Any exception from the guards above or from this conversion ends up in the outer
             ' Catch and is shown in a message box.
-            Dim modeValue = CByte(_cboMode.SelectedItem)
             Dim printerName = Convert.ToString(_cboPrinter.SelectedItem, CultureInfo.CurrentCulture)
-            Dim printer = LabelPrinterFactory.Create(CType(modeValue, PrinterMode))
+            Dim printer = LabelPrinterFactory.Create(CType(_cboMode.SelectedItem, PrinterMode))
             Dim printedOk = 0
 
             For Each row In rows
@@ -480,8 +479,7 @@ Public Class FrmBatchPrint
                 Throw New InvalidOperationException("Select a printer mode first.")
             End If
 
-            Dim modeValue = CByte(_cboMode.SelectedItem)
-            Dim mode = CType(modeValue, PrinterMode)
+            Dim mode = CType(_cboMode.SelectedItem, PrinterMode)
             Dim printerName = If(_cboPrinter.SelectedItem Is Nothing, "", Convert.ToString(_cboPrinter.SelectedItem, CultureInfo.CurrentCulture))
             ' Uses the selected rows, or all rows when none are selected.
             Dim rows = GetTargetRows(True)

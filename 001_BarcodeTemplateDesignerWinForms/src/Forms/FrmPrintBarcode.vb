@@ -124,8 +124,7 @@ Public Class FrmPrintBarcode
             Return _renderer.Render(_template, BuildData())
         End If
 
-        Dim service = New ProductionPrintRasterService(_renderer)
-        Return service.RenderMonochromeBitmap(_template, BuildData(), printerName, SelectedPrinterMode())
+        Return New ProductionPrintRasterService(_renderer).RenderMonochromeBitmap(_template, BuildData(), printerName, SelectedPrinterMode())
     End Function
 
     Private Function SelectedPrinterName() As String

@@ -53,7 +53,7 @@ Public Class FrmPrinterCalibration
         For Each mode As Object In [Enum].GetValues(GetType(PrinterMode))
             ' Items are stored as typed enum values, so SelectedPrinterMode can DirectCast them,
             ' and their ToString is the member name that ApplyProfileToForm matches.
-            _cmbPrinterMode.Items.Add(CType(CByte(mode), PrinterMode))
+            _cmbPrinterMode.Items.Add(mode)
         Next
 
         If _cmbPrinterMode.Items.Count > 0 Then
@@ -68,7 +68,7 @@ Public Class FrmPrinterCalibration
 
         _cmbWindowsBitmapLayout.Items.Clear()
         For Each layoutMode As Object In [Enum].GetValues(GetType(WindowsBitmapLayoutMode))
-            _cmbWindowsBitmapLayout.Items.Add(CType(CInt(layoutMode), WindowsBitmapLayoutMode))
+            _cmbWindowsBitmapLayout.Items.Add(layoutMode)
         Next
 
         If _cmbWindowsBitmapLayout.Items.Count > 0 Then
@@ -77,7 +77,7 @@ Public Class FrmPrinterCalibration
 
         _cmbDitherMode.Items.Clear()
         For Each ditherMode As Object In [Enum].GetValues(GetType(MonochromeDitherMode))
-            _cmbDitherMode.Items.Add(CType(CInt(ditherMode), MonochromeDitherMode))
+            _cmbDitherMode.Items.Add(ditherMode)
         Next
 
         If _cmbDitherMode.Items.Count > 0 Then

@@ -101,7 +101,7 @@ Public Class FrmPrinterDiagnostics
         For Each modeValue As Object In [Enum].GetValues(GetType(WindowsBitmapLayoutMode))
             ' Items are stored as boxed enum values, so SelectedLayoutMode's TypeOf check
             ' succeeds. Their ToString names are what SelectComboText matches on.
-            _cmbWindowsBitmapLayout.Items.Add(CType(CInt(modeValue), WindowsBitmapLayoutMode))
+            _cmbWindowsBitmapLayout.Items.Add(modeValue)
         Next
 
         SelectStoredLayoutForPrinter()

@@ -275,8 +275,7 @@ Public Class FrmScannerQa
             Return _renderer.Render(_template, data)
         End If
 
-        Dim previewService As New ProductionPrintRasterService(_renderer)
-        Return previewService.RenderMonochromeBitmap(_template, data, printerName, SelectedPrinterMode())
+        Return New ProductionPrintRasterService(_renderer).RenderMonochromeBitmap(_template, data, printerName, SelectedPrinterMode())
     End Function
 
     Private Sub PrinterPreviewSelectionChanged(sender As Object, e As EventArgs) Handles _cboPrinter.SelectedIndexChanged, _cboMode.SelectedIndexChanged

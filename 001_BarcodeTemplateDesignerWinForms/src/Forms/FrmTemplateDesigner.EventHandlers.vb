@@ -619,7 +619,7 @@ Namespace Forms
             For Each value In [Enum].GetValues(GetType(ContentAlignment))
                 ' Items are stored as ContentAlignment values, not integers or strings. That lets
                 ' SelectComboItem's Object.Equals match them against TextAlign.
-                _cmbQuickAlign.Items.Add(CType(CInt(value), ContentAlignment))
+                _cmbQuickAlign.Items.Add(value)
             Next
         End Sub
         Private Sub PopulatePresets()

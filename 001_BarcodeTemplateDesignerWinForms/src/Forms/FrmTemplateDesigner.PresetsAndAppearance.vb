@@ -75,7 +75,7 @@ Partial Public Class FrmTemplateDesigner
             ' Alignment is only applied when the selected item is a boxed ContentAlignment. Any
             ' other item type leaves TextAlign as it is.
             If _cmbQuickAlign.SelectedItem IsNot Nothing AndAlso _cmbQuickAlign.SelectedItem.GetType() Is GetType(ContentAlignment) Then
-                Dim align = CType(CInt(_cmbQuickAlign.SelectedItem), ContentAlignment)
+                Dim align = DirectCast(_cmbQuickAlign.SelectedItem, ContentAlignment)
                 If textElement.TextAlign <> align Then
                     textElement.TextAlign = align
                     changed = True
@@ -120,8 +120,7 @@ Partial Public Class FrmTemplateDesigner
     ''' The menu opens just below the anchor control. A missing anchor shows nothing.
     ''' </summary>
     Private Sub ShowVariableMenu(anchor As Control)
-        Dim target = anchor
-        If target Is Nothing Then
+        If anchor Is Nothing Then
             Exit Sub
         End If
 
@@ -145,7 +144,7 @@ Partial Public Class FrmTemplateDesigner
         AddHandler menu.Closed, Sub(sender As Object, e As ToolStripDropDownClosedEventArgs)
                                     BeginInvoke(New Action(Sub() menu.Dispose()))
                                 End Sub
-        menu.Show(target, New Point(0, target.Height))
+        menu.Show(anchor, New Point(0, anchor.Height))
     End Sub
     ''' <summary>
     ''' The caption shows the expression after two spaces. A click replaces the whole binding text
