@@ -27,13 +27,13 @@ Friend Class Code128Encoder
         "114131", "311141", "411131", "211412", "211214", "211232", "2331112"}
 
     Private Const StartA As Integer = 103
-    Private Const StartB As Integer = 104
+    Friend Const StartB As Integer = 104
     Private Const StartC As Integer = 105
     Private Const CodeA As Integer = 101
     Private Const CodeB As Integer = 100
     Private Const CodeC As Integer = 99
-    Private Const Fnc1 As Integer = 102
-    Private Const StopCode As Integer = 106
+    Friend Const Fnc1 As Integer = 102
+    Friend Const StopCode As Integer = 106
 
     Public Sub New(Optional gs1 As Boolean = False)
         _gs1 = gs1

@@ -12,12 +12,12 @@ Friend Class Gs1128Encoder
         Dim elements = Gs1Parser.ParseBracketed(value.Trim())
         Dim codewords As New List(Of Integer)()
         ' 104 is the Code 128 Start B value, which also serves as the checksum's starting term.
-        codewords.Add(104)
-        codewords.Add(102) ' Initial FNC1 for GS1-128 application identifier data.
+        codewords.Add(Code128Encoder.StartB)
+        codewords.Add(Code128Encoder.Fnc1) ' Initial FNC1 for GS1-128 application identifier data.
 
         For Each element In elements
             If element.IsFnc1 Then
-                codewords.Add(102)
+                codewords.Add(Code128Encoder.Fnc1)
             Else
                 For Each ch In element.Text
                     Dim code = AscW(ch)
@@ -40,7 +40,7 @@ Friend Class Gs1128Encoder
 
         codewords.Add(checksum Mod 103)
         ' 106 is the Stop codeword. It is added after the checksum so it is not weighted.
-        codewords.Add(106)
+        codewords.Add(Code128Encoder.StopCode)
 
         Return New BarcodeResult With {
             .Kind = BarcodeContentKind.Linear1D,

@@ -622,7 +622,7 @@ Public Class LabelDesignerCanvas
         ' A line with both sides at zero gets a horizontal length of the grid size, but never less
         ' than 0.5 mm.
         If TypeOf element Is LineElement AndAlso newWidth = 0D AndAlso newHeight = 0D Then
-            newWidth = Math.Max(GridSizeMm, 0.5D)
+            newWidth = Math.Max(GridSizeMm, MinimumElementSizeMm)
         End If
 
         If _template IsNot Nothing AndAlso _template.Page IsNot Nothing Then
