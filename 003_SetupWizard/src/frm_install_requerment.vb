@@ -99,7 +99,7 @@ Public Class frm_install_requerment
                 Directory.CreateDirectory(extractPath)
             End If
 
-            ' Step 1: Extract SQL Server files
+            ' Extract SQL Server files
             Dim extractProcess As New Process()
             extractProcess.StartInfo.FileName = Me.requirementfilepath & "\SQLEXPR_x64_ENU.exe"
             extractProcess.StartInfo.Arguments = "/x:" & extractPath & " /q"
@@ -109,7 +109,7 @@ Public Class frm_install_requerment
             ' The wait ensures SETUP.exe has been extracted before it is launched.
             extractProcess.WaitForExit()
 
-            ' Step 2: If the instance name is already taken, pick a new one
+            ' If the instance name is already taken, pick a new one
             If InstanceNameExists($"{My.Computer.Name}\{code.instance_name}") Then
                 code.instance_name = Get_New_Instance_Name("GrapesServer")
             End If
@@ -179,7 +179,7 @@ Public Class frm_install_requerment
                 ' Returning here skips port and firewall configuration for a failed install.
                 Return
             End If
-            ' Step 5: Configure TCP port and firewall
+            ' Configure TCP port and firewall
             ConfigureSqlPortAndFirewall(code.instance_name)
 
             If needsRestart Then
