@@ -142,7 +142,7 @@ Partial Public Class FrmTemplateDesigner
         AddVariableMenuItem(menu, "Production Date", "{ProDate:dd/MM/yyyy}")
         AddVariableMenuItem(menu, "Expiry Date", "{ExpDate:dd/MM/yyyy}")
         AddHandler menu.Closed, Sub(sender As Object, e As ToolStripDropDownClosedEventArgs)
-                                    BeginInvoke(New Action(Sub() menu.Dispose()))
+                                    BeginInvoke(New MethodInvoker(AddressOf menu.Dispose))
                                 End Sub
         menu.Show(anchor, New Point(0, anchor.Height))
     End Sub
