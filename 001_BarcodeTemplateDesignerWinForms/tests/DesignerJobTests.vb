@@ -371,6 +371,7 @@ Public Class DesignerJobTests
     <Fact>
     Public Sub SampleDataAndPresetsFeedThePreview()
         Sta(Sub()
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
                 Dim d = Designer()
                 d._txtSampleBarcode.Text = "987"
                 Assert.Equal("987", d._canvas.SampleData.Barcode)
@@ -378,6 +379,7 @@ Public Class DesignerJobTests
                 d._cmbSamplePreset.SelectedItem = "Arabic product name"
                 Click(d._btnApplySamplePreset)
                 Assert.Equal({"منتج تجريبي طويل", "د.ب"}, {d._canvas.SampleData.ProductNameAr, d._canvas.SampleData.Currency})
+                Assert.Equal(1.5D, d._canvas.SampleData.Price)
                 Assert.DoesNotContain("*", d.Text)
             End Sub)
     End Sub

@@ -75,6 +75,7 @@ Public Class DialogJobTests
     <Fact>
     Public Sub PreviewPngAndZplCommandAreSaved()
         Sta(Sub()
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
                 Dim d = Designer()
                 Dim png = Temp("label.png")
                 Dim zpl = Temp("label.zpl")
@@ -94,6 +95,7 @@ Public Class DialogJobTests
                 Dim command = File.ReadAllText(zpl)
                 Assert.StartsWith("^XA", command)
                 Assert.Contains("^FDTea^FS", command)
+                Assert.Contains("^FDBD 1.500^FS", command)
             End Sub)
     End Sub
 
@@ -137,6 +139,7 @@ Public Class DialogJobTests
         Sta(Sub()
                 Dim folder = Temp("commands")
                 Directory.CreateDirectory(folder)
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
                 Using f As New FrmBatchPrint(SampleTemplateFactory.CreateRetail50x30())
                     f.Show()
                     f._gridRows.Rows(1).Cells(0).Value = ""
@@ -145,6 +148,7 @@ Public Class DialogJobTests
                     OnModal(PickFolder(folder))
                     f._btnSaveCommands.PerformClick()
                     Assert.Equal({"RETAIL_50X30_001_123456789012.zpl", "RETAIL_50X30_003_123456789012.zpl"}, Directory.GetFiles(folder).Select(Function(p) Path.GetFileName(p)).OrderBy(Function(n) n).ToArray())
+                    Assert.Contains("^FDBD 1.500^FS", File.ReadAllText(Path.Combine(folder, "RETAIL_50X30_001_123456789012.zpl")))
                 End Using
             End Sub)
     End Sub

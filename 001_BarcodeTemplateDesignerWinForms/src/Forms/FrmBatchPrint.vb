@@ -141,12 +141,12 @@ Public Class FrmBatchPrint
     Private Function BuildData(row As DataGridViewRow) As LabelData
         Dim price As Decimal = 0D
         Dim priceText = GetCellText(row, colPrice.Name)
-        ' Current culture is tried first, invariant only if that fails. With NumberStyles.Any,
-        ' group separators are accepted too, so the result depends on the user's culture.
-        If Not Decimal.TryParse(priceText, NumberStyles.Any, CultureInfo.CurrentCulture, price) Then
+        ' Current culture is tried first, invariant only if that fails. Group separators are not
+        ' accepted, so "1.500" is 1.5 even where '.' groups thousands.
+        If Not Decimal.TryParse(priceText, NumberStyles.Any And Not NumberStyles.AllowThousands, CultureInfo.CurrentCulture, price) Then
             ' If both parses fail, price stays 0. A blank price is also accepted by ValidateRow
             ' and becomes 0 here.
-            Decimal.TryParse(priceText, NumberStyles.Any, CultureInfo.InvariantCulture, price)
+            Decimal.TryParse(priceText, NumberStyles.Any And Not NumberStyles.AllowThousands, CultureInfo.InvariantCulture, price)
         End If
 
         Return New LabelData() With {
@@ -308,8 +308,8 @@ Public Class FrmBatchPrint
         ' A blank price is allowed. Only non-blank text that fails both culture parses is an
         ' error.
         If Not String.IsNullOrWhiteSpace(priceText) AndAlso
-           Not Decimal.TryParse(priceText, NumberStyles.Any, CultureInfo.CurrentCulture, price) AndAlso
-           Not Decimal.TryParse(priceText, NumberStyles.Any, CultureInfo.InvariantCulture, price) Then
+           Not Decimal.TryParse(priceText, NumberStyles.Any And Not NumberStyles.AllowThousands, CultureInfo.CurrentCulture, price) AndAlso
+           Not Decimal.TryParse(priceText, NumberStyles.Any And Not NumberStyles.AllowThousands, CultureInfo.InvariantCulture, price) Then
             errors.Add("price is invalid")
         End If
 

@@ -79,10 +79,12 @@ Public Class FrmPrintBarcode
 
     Private Function BuildData() As LabelData
         Dim parsedPrice As Decimal = 0D
-        ' A failed parse leaves the price at 0 and no error is shown. The current culture decides
-        ' the separator: "1.500" is 1.5 where '.' is the decimal point and 1500 where '.' groups
-        ' thousands.
-        Decimal.TryParse(_txtPrice.Text, Globalization.NumberStyles.Any, Globalization.CultureInfo.CurrentCulture, parsedPrice)
+        ' A failed parse leaves the price at 0 and no error is shown. Group separators are not
+        ' accepted, and text the current culture cannot read is read in the invariant culture, so
+        ' "1.500" is 1.5 even where '.' groups thousands.
+        If Not Decimal.TryParse(_txtPrice.Text, Globalization.NumberStyles.Any And Not Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.CurrentCulture, parsedPrice) Then
+            Decimal.TryParse(_txtPrice.Text, Globalization.NumberStyles.Any And Not Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, parsedPrice)
+        End If
 
         Return New LabelData() With {
             .Barcode = _txtBarcode.Text,

@@ -294,12 +294,12 @@ Partial Public Class FrmTemplateDesigner
             price = 1.5D
         End If
 
-        ' Text is parsed in the current culture first, then the invariant culture.
-        ' NumberStyles.Any also accepts currency symbols and group separators. If both parses
-        ' fail, TryParse leaves price at 0.
+        ' Text is parsed in the current culture first, then the invariant culture. Currency
+        ' symbols are accepted, group separators are not, so "1.500" is 1.5 in every culture. If
+        ' both parses fail, TryParse leaves price at 0.
         If _txtSamplePrice IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(_txtSamplePrice.Text) Then
-            If Not Decimal.TryParse(_txtSamplePrice.Text, NumberStyles.Any, CultureInfo.CurrentCulture, price) Then
-                Decimal.TryParse(_txtSamplePrice.Text, NumberStyles.Any, CultureInfo.InvariantCulture, price)
+            If Not Decimal.TryParse(_txtSamplePrice.Text, NumberStyles.Any And Not NumberStyles.AllowThousands, CultureInfo.CurrentCulture, price) Then
+                Decimal.TryParse(_txtSamplePrice.Text, NumberStyles.Any And Not NumberStyles.AllowThousands, CultureInfo.InvariantCulture, price)
             End If
         End If
 
