@@ -9,6 +9,12 @@ Public Module code
     ''' </summary>
     Public instance_name As String = "GrapesServer"
 
+    ''' <summary>
+    ''' The sa password of the SQL Server that the requirements step installed in this run, made
+    ''' new for each install; Nothing until then. The server step's Default button fills it in.
+    ''' </summary>
+    Public sa_password As String
+
     ' Each step is one instance that is hidden and shown again, so going back keeps its entries.
     Public frmupgrade As New frm_upgrade
     Public frmwelcome As New frm_welcome

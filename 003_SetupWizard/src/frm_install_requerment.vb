@@ -130,7 +130,8 @@ Public Class frm_install_requerment
             instalArgs &= " /INSTANCEID=" & code.instance_name
             instalArgs &= " /SQLSVCACCOUNT=""NT AUTHORITY\Network Service"""
             instalArgs &= " /SQLSYSADMINACCOUNTS=""" & user & """"
-            instalArgs &= " /SAPWD=YOUR_SA_PASSWORD"
+            code.sa_password = NewSaPassword()
+            instalArgs &= " /SAPWD=""" & code.sa_password & """"
             instalArgs &= " /SECURITYMODE=SQL"
             instalArgs &= " /SQLSVCSTARTUPTYPE=Automatic"
             instalArgs &= " /TCPENABLED=1"
@@ -191,6 +192,18 @@ Public Class frm_install_requerment
             MessageBox.Show("Error: " & ex.Message, "Installation Failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A random sa password for one install. The fixed "Aa1#" start meets SQL Server's rule of
+    ''' three kinds of character whatever the random part holds.
+    ''' </summary>
+    Private Function NewSaPassword() As String
+        Dim bytes(17) As Byte
+        Using random As New Security.Cryptography.RNGCryptoServiceProvider()
+            random.GetBytes(bytes)
+        End Using
+        Return "Aa1#" & Convert.ToBase64String(bytes)
+    End Function
 
     Public Function ConfigureSqlPortAndFirewall(instanceName As String, Optional startPort As Integer = 1433) As Integer
         Try

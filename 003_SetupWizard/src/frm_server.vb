@@ -428,7 +428,7 @@ Public Class frm_server
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         txt_user_id.Text = "sa"
-        txt_password.Text = "<DEFAULT_SA_PASSWORD>"
+        txt_password.Text = If(code.sa_password, "<DEFAULT_SA_PASSWORD>")
     End Sub
 
     ''' <summary>

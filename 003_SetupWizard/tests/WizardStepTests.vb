@@ -93,4 +93,38 @@ Public Class WizardStepTests
         Assert.Single(messages)
         Assert.StartsWith("No saved connection", messages(0))
     End Sub
+
+    ''' <summary>
+    ''' Mono starts the wizard's SQL Server setup path on drive C: from C:/Installers/SQL2014 under the working
+    ''' directory once a file of the unmapped name is there too, so a script takes the place of setup and records
+    ''' the command line of each install.
+    ''' </summary>
+    <Fact>
+    Public Sub SqlServerInstall_GivesEachInstallItsOwnSaPassword_WhichDefaultFillsIn()
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "wizard-tests", Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(IO.Path.Combine(folder, "setup.sh"), "#!/bin/sh" & vbLf & "printf '%s\n' ""$*"" >> setup.log" & vbLf)
+        Process.Start(New ProcessStartInfo("sh", "-c ""chmod +x setup.sh && mkdir -p C:/Installers/SQL2014 && cp setup.sh C:/Installers/SQL2014/SETUP.exe && cp setup.sh 'C:\Installers\SQL2014\SETUP.exe'""") With {.WorkingDirectory = folder, .UseShellExecute = False}).WaitForExit()
+        Dim directory = Environment.CurrentDirectory
+        Try
+            Environment.CurrentDirectory = folder
+            For Each install In {1, 2}
+                Dim requirements As New frm_install_requerment()
+                ' The test host is not the wizard's folder, so the package is taken from beside the wizard.
+                GetType(frm_install_requerment).GetField("requirementfilepath", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(requirements, IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "System Requirements"))
+                WizardUi.Run(Sub() requirements.InstallSQLServer2014WithExtract(Sub(progress) Return))
+            Next
+        Finally
+            Environment.CurrentDirectory = directory
+        End Try
+        Dim passwords = IO.File.ReadAllLines(IO.Path.Combine(folder, "setup.log")).Select(Function(line) Text.RegularExpressions.Regex.Match(line, "/SAPWD=(\S+)").Groups(1).Value).ToArray()
+        Assert.Equal(2, passwords.Length)
+        Assert.NotEqual(passwords(0), passwords(1))
+
+        WizardUi.Run(Sub()
+                         frmserver.Show()
+                         frmserver.Button1.PerformClick()
+                     End Sub)
+        Assert.Equal({"sa", passwords(1)}, {frmserver.txt_user_id.Text, frmserver.txt_password.Text})
+    End Sub
 End Class
